@@ -64,9 +64,9 @@ Friend Class frmCalculator
         TheLoan.BalloonAmount = Val(txtBalloonPayment.Text)
         TheLoan.InterestOnly = IIf(chkInterestOnly.CheckState = 1, True, False)
         TheLoan.InterestRate = Val(txtInterest.Text)
-        TheLoan.InterestMethod = Loan.InterestMethodEnum.FlatRate
+        TheLoan.InterestMethod = Loan.InterestMethodEnum.Yearly_Interest
         TheLoan.Periods = Val(txtPeriods.Text)
-        TheLoan.Collection = Loan.PeriodEnum.Monthly
+        TheLoan.Collection = Loan.PeriodEnum.Monthly_Period
         TheLoan.DecimalPlaces = 2
 
 
@@ -168,7 +168,7 @@ Friend Class frmCalculator
 
         TheLoan.DecimalPlaces = 2
         TheLoan.APRRounding = 2
-        TheLoan.InstallmentRounding = Loan.InstallmentRoundingMethodEnum.ToNearestPence
+        TheLoan.InstallmentRounding = Loan.InstallmentRoundingMethodEnum.Round_To_Last
         'end loading object
     End Sub
     Private Sub frmCalculator_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed

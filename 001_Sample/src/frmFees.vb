@@ -517,7 +517,7 @@ LoadFeeDefaultOnError:
 
         With objFee
             If cboPaidWhen.SelectedIndex = -1 Then
-                .PaidWhen = Loan.PaidWhenEnum.FirstInstallment
+                .PaidWhen = Loan.PaidWhenEnum.First_Installment
             Else
                 .PaidWhen = cboPaidWhen.SelectedIndex
             End If
@@ -583,7 +583,7 @@ AddFeeOnError:
 
         With objFee
             If cboPaidWhen.SelectedIndex = -1 Then
-                .PaidWhen = Loan.PaidWhenEnum.FirstInstallment
+                .PaidWhen = Loan.PaidWhenEnum.First_Installment
             Else
                 .PaidWhen = cboPaidWhen.SelectedIndex
             End If

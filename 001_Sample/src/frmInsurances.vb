@@ -517,7 +517,7 @@ err_Renamed:
 		With objInsurance
 			' With no Paid When chosen, the item is saved as paid with the first installment.
 			If Me.cboPaidWhen.SelectedIndex = -1 Then
-				.PaidWhen = LoanEngineNET.Loan.PaidWhenEnum.First
+				.PaidWhen = LoanEngineNET.Loan.PaidWhenEnum.First_Installment
 			Else
 				.PaidWhen = Me.cboPaidWhen.SelectedIndex
 			End If
@@ -577,7 +577,7 @@ err_Renamed:
 
         With objInsurance
             If Me.cboPaidWhen.SelectedIndex = -1 Then
-                .PaidWhen = LoanEngineNET.Loan.PaidWhenEnum.First
+                .PaidWhen = LoanEngineNET.Loan.PaidWhenEnum.First_Installment
             Else
                 .PaidWhen = Me.cboPaidWhen.SelectedIndex
             End If

@@ -1158,7 +1158,7 @@ IsRecordLockedExit:
         'Close the Connection
         On Error Resume Next
         rsTemp.Close()
-        rsTemp.dipose()
+        rsTemp.Dispose()
         Exit Function
 
 IsRecordLockedErr:

@@ -361,12 +361,12 @@ Module ActiveXLicensing
             strLicenseGUID = Trim(udtLicenseGotken.LicenseGUID)
 
             If GetRegisteredLicenseKey <> "" Then
-                GetRegisteredLicenseKey = udtCryptoAPI.Decrypt(GetRegisteredLicenseKey, "")
+                GetRegisteredLicenseKey = udtCryptoAPI.Decrypt(GetRegisteredLicenseKey, "ENCRYPTION-KEY-PLACEHOLDER")
                 GetRegisteredLicenseKey = Trim(Left(GetRegisteredLicenseKey, 19))
 
             End If
 
-            If strLicenseGUID <> "" Then strLicenseGUID = udtCryptoAPI.Decrypt(strLicenseGUID, "")
+            If strLicenseGUID <> "" Then strLicenseGUID = udtCryptoAPI.Decrypt(strLicenseGUID, "ENCRYPTION-KEY-PLACEHOLDER")
             FileClose(intLicKeyFileNum)
         End If
 
@@ -384,7 +384,7 @@ Module ActiveXLicensing
 
         GetValidationDate = CStr(regkey.GetValue(strRegistryItem))
 
-        GetValidationDate = Trim(udtCryptoAPI.Decrypt(GetValidationDate, ""))
+        GetValidationDate = Trim(udtCryptoAPI.Decrypt(GetValidationDate, "ENCRYPTION-KEY-PLACEHOLDER"))
 
     End Function
 
@@ -406,7 +406,7 @@ Module ActiveXLicensing
 
         GetFirstUseDate = CStr(regkey.GetValue(strRegistryItem))
 
-        GetFirstUseDate = Trim(udtCryptoAPI.Decrypt(GetFirstUseDate, ""))
+        GetFirstUseDate = Trim(udtCryptoAPI.Decrypt(GetFirstUseDate, "ENCRYPTION-KEY-PLACEHOLDER"))
 
     End Function
 
@@ -430,7 +430,7 @@ Module ActiveXLicensing
 
         strRetreivedString = Trim(CStr(regkey.GetValue(strRegistryItem)))
 
-        GetEvaluationExpired = IIf(UCase(udtCryptoAPI.Decrypt(strRetreivedString, "")) = "TRUE", True, False)
+        GetEvaluationExpired = IIf(UCase(udtCryptoAPI.Decrypt(strRetreivedString, "ENCRYPTION-KEY-PLACEHOLDER")) = "TRUE", True, False)
 
     End Function
 
@@ -450,7 +450,7 @@ Module ActiveXLicensing
 
         GetExpiryDate = CStr(regkey.GetValue(strRegistryItem))
 
-        GetExpiryDate = Trim(udtCryptoAPI.Decrypt(GetExpiryDate, ""))
+        GetExpiryDate = Trim(udtCryptoAPI.Decrypt(GetExpiryDate, "ENCRYPTION-KEY-PLACEHOLDER"))
 
     End Function
 
@@ -473,7 +473,7 @@ Module ActiveXLicensing
 
         strRegKey = CStr(regkey.GetValue(strRegistryItem))
 
-        GetRegisteredUser = Trim(udtCryptoAPI.Decrypt(strRegKey, ""))
+        GetRegisteredUser = Trim(udtCryptoAPI.Decrypt(strRegKey, "ENCRYPTION-KEY-PLACEHOLDER"))
 
     End Function
 
@@ -496,7 +496,7 @@ Module ActiveXLicensing
 
         strRegKey = CStr(regkey.GetValue(strRegistryItem))
 
-        GetLicenseGUID = Trim(udtCryptoAPI.Decrypt(strRegKey, ""))
+        GetLicenseGUID = Trim(udtCryptoAPI.Decrypt(strRegKey, "ENCRYPTION-KEY-PLACEHOLDER"))
     End Function
 
     Public Function GetSerialNumber() As String
@@ -517,7 +517,7 @@ Module ActiveXLicensing
 
         strRegKey = CStr(regkey.GetValue(strRegistryItem))
 
-        GetSerialNumber = Trim(udtCryptoAPI.Decrypt(strRegKey, ""))
+        GetSerialNumber = Trim(udtCryptoAPI.Decrypt(strRegKey, "ENCRYPTION-KEY-PLACEHOLDER"))
     End Function
 
     Public Function GetRegisteredOrganization() As String
@@ -538,7 +538,7 @@ Module ActiveXLicensing
 
         strRegKey = CStr(regkey.GetValue(strRegistryItem))
 
-        GetRegisteredOrganization = Trim(udtCryptoAPI.Decrypt(strRegKey, ""))
+        GetRegisteredOrganization = Trim(udtCryptoAPI.Decrypt(strRegKey, "ENCRYPTION-KEY-PLACEHOLDER"))
     End Function
 
     Public Function ValidateEvaluation() As Boolean
@@ -826,7 +826,7 @@ Module ActiveXLicensing
         strKey = udtCryptoAPI.Encrypt("Locked", "ENCRYPTION-KEY-PLACEHOLDER")
         strValue = GetSetting("8a04ca07-7ee6-498e-8c44-6d941346072a", "Settings", strKey, "")
         If strValue <> "" Then
-            strSetting = Trim(udtCryptoAPI.Decrypt(strValue, ""))
+            strSetting = Trim(udtCryptoAPI.Decrypt(strValue, "ENCRYPTION-KEY-PLACEHOLDER"))
         End If
         If UCase(strSetting) = "TRUE" Then
             Return True
@@ -860,7 +860,7 @@ Module ActiveXLicensing
         strKey = udtCryptoAPI.Encrypt("First Use", "ENCRYPTION-KEY-PLACEHOLDER")
         strValue = GetSetting("8a04ca07-7ee6-498e-8c44-6d941346072a", "Settings", strKey, "")
         If strValue <> "" Then
-            strSetting = Trim(udtCryptoAPI.Decrypt(strValue, ""))
+            strSetting = Trim(udtCryptoAPI.Decrypt(strValue, "ENCRYPTION-KEY-PLACEHOLDER"))
         End If
         If UCase(strSetting) = "TRUE" Then
             Return True
@@ -1301,7 +1301,7 @@ LoadLicenseErrorHandler:
             FileClose(intLicKeyFileNum)
             ' Strip out the License information
             strTemp = Trim(udtLicenseFileData.LicenseString)
-            strLicenseFileEncrypted = udtCryptoAPI.Decrypt(strTemp, "")
+            strLicenseFileEncrypted = udtCryptoAPI.Decrypt(strTemp, "ENCRYPTION-KEY-PLACEHOLDER")
 
             ' Create the INI file and write out the License Information
             intLicKeyFileNum = FreeFile()

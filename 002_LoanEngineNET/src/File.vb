@@ -62,7 +62,7 @@ Friend Class File
         Dim i As Short
         Dim PathTemp As String = ""
 
-        If InStr(PathName, "\") = 0 Then
+        If InStr(PathName, IO.Path.DirectorySeparatorChar) = 0 Then
             If InStr(PathName, ":") = 2 Then
                 PathTemp = Left(PathName, 2)
             Else
@@ -70,7 +70,7 @@ Friend Class File
             End If
         Else
             For i = Len(PathName) To 1 Step -1
-                If Mid(PathName, i, 1) = "\" Then
+                If Mid(PathName, i, 1) = IO.Path.DirectorySeparatorChar Then
                     PathTemp = Left(PathName, i)
                     Exit For
                 End If

@@ -7,7 +7,7 @@ Imports Microsoft.VisualBasic.Compatibility
 Imports Microsoft.VisualBasic.Compatibility.VB6
 Imports System.Net.Dns
 
-Module Functions
+Public Module Functions
 
     Public Function GetGUID() As String
         'WINDOWS-SPECIFIC - use internal sql server Uniqueidentifier if converted to other platforms.
@@ -111,6 +111,11 @@ EH:
         'Generate GUID, prefix with identifier e.g. CI,DN and convert to uppercase
         Return sPrefix & CreateGUID(bForceUpper, bGUIDWithBraces)
 
+    End Function
+
+    ''' <summary>True when an AddNew gave a new ID, as the siblings' CBool(AddNew()) does.</summary>
+    Public Function IsSuccessful(ByVal lngNewID As Integer) As Boolean
+        Return lngNewID <> 0
     End Function
 
 End Module

@@ -592,4 +592,9 @@ ErrorLocation:
         Resume ErrorExit
     End Function
 
+    ''' <summary>Releases the template's recordset once a collection has copied its rows.</summary>
+    Public Sub Declass()
+        DisConnect()
+    End Sub
+
 End Class

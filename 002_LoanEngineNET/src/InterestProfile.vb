@@ -504,4 +504,9 @@ ErrLabel:
 
     End Function
 
+    ''' <summary>Releases the template's recordset once a collection has copied its rows.</summary>
+    Public Sub Declass()
+        DisConnect()
+    End Sub
+
 End Class

@@ -97,7 +97,7 @@ ErrorTrap:
 		strComputer = GetMachineName()
 		' GetIPAddress may return several addresses separated by new lines; both branches below
 		' keep only the first, so one address is logged.
-		astrIPAddress = Split(GetIPAddress(strComputer), vbNewLine)
+		astrIPAddress = Strings.Split(GetIPAddress(strComputer), vbNewLine)
 		If UBound(astrIPAddress) > 0 Then
 			strIPAddress = astrIPAddress(0)
 		Else : strIPAddress = astrIPAddress(0)

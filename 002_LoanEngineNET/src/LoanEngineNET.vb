@@ -356,7 +356,7 @@ ErrOpenTable:
         ' a closed state before reopening.
         If Not TableTemp Is Nothing Then
             TableTemp.Close()
-            TableTemp.dipose()
+            TableTemp.Dispose()
             mblnPersist = False
         End If
     End Sub

@@ -285,8 +285,8 @@ TOP:
                 'Evaluation is still Active
                 'Work out end of evaluation
                 Me.Text = "Product Evaluation"
-                ldatExpireAt = DateAdd(DateInterval.Day, gdblLicenseDuration, GetFirstUseDate)
-                ldblDaysRemaining = DateDiff(DateInterval.Day, Today, ldatExpireAt)
+                ldatExpireAt = DateAdd(DateInterval.Day, gdblLicenseDuration, CDate(GetFirstUseDate))
+                ldblDaysRemaining = DateDiff(DateInterval.Day, Today, CDate(ldatExpireAt))
                 lstrLicenseStatus = "There are " & ldblDaysRemaining & " days remaining in the trial period."
                 lblLicense.Text = lstrLicenseStatus
             Else

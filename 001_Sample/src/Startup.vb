@@ -1,0 +1,51 @@
+Option Explicit On
+''' <summary>
+''' Starts the Loan Calculator: the Database dialog first (Cancel ends the program), then the
+''' library is connected to the database the dialog saved, then the calculator is shown.
+''' </summary>
+Module Startup
+
+    <STAThread()> _
+    Public Sub Main()
+        Dim dlgDatabase As New frmDatabase
+        dlgDatabase.ShowDialog()
+        If dlgDatabase.Cancelled Then Exit Sub
+
+        ConnectDatabase()
+        frmCalculator.ShowDialog()
+    End Sub
+
+    ''' <summary>
+    ''' Connects through IDBServer by the saved settings: a connection string; a SQL Server database
+    ''' by server and name, its tables built where missing; or an Access file, opened or created
+    ''' with its tables.
+    ''' </summary>
+    Private Sub ConnectDatabase()
+        Dim server As New IDBServer
+        Dim strServer As String = GetSetting(My.Application.Info.ProductName, "Settings", "Provider", "")
+        Dim strDatabase As String = GetSetting(My.Application.Info.ProductName, "Settings", "DatabaseName", "")
+
+        If CBool(GetSetting(My.Application.Info.ProductName, "Settings", "Use Connection String", 0)) Then
+            server.Connect(GetSetting(My.Application.Info.ProductName, "Settings", "Connection String", ""))
+        ElseIf CBool(GetSetting(My.Application.Info.ProductName, "Settings", "SQL Database", 0)) Then
+            server.SQLConnect(strServer, strDatabase)
+            Call New IDBStructures().BuildMDBTables()
+        Else
+            server.CreateMDB(strServer, strDatabase, True)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The text the Paid When lists show for a value, in the order of their combo boxes.
+    ''' </summary>
+    Public Function GetPaidWhenTranslation(ByVal PaidWhen As Loan.PaidWhenEnum) As String
+        Select Case PaidWhen
+            Case Loan.PaidWhenEnum.First_Installment : Return "First Installment"
+            Case Loan.PaidWhenEnum.Spread_In_Installments : Return "Spread in Installments"
+            Case Loan.PaidWhenEnum.Last_Installment : Return "Last Installment"
+            Case Loan.PaidWhenEnum.Period_Installment : Return "Period Installment"
+            Case Else : Return "Custom Installment"
+        End Select
+    End Function
+
+End Module
