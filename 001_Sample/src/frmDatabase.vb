@@ -60,8 +60,8 @@ Friend Class frmDatabase
 		x = CommonDialogOpen.ShowDialog()
 		
 		If x = System.Windows.Forms.DialogResult.OK Then
-			txtServer.Text = VB.Left(CommonDialogOpen.FileName, Len(CommonDialogOpen.FileName) - Len(CommonDialogOpen.FileName))
-			txtDatabase.Text = CommonDialogOpen.FileName
+			txtServer.Text = VB.Left(CommonDialogOpen.FileName, Len(CommonDialogOpen.FileName) - Len(System.IO.Path.GetFileName(CommonDialogOpen.FileName)))
+			txtDatabase.Text = System.IO.Path.GetFileName(CommonDialogOpen.FileName)
 		End If
 		
 	End Sub

@@ -9,7 +9,7 @@ Friend Class File
         If InStr(strFileName, ".") = 0 Then
             strTemp = strFileName
         Else
-            For i = 1 To Len(strFileName)
+            For i = Len(strFileName) To 1 Step -1
                 If Mid(strFileName, i, 1) = "." Then
                     strTemp = Left(strFileName, i - 1)
                     Exit For

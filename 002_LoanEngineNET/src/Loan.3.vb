@@ -762,10 +762,10 @@ ProcError:
                 dblModifiedRate = 2 * dblYearAdjust
                 CalcInterestRate = Rate(mlngPeriods, -curInstallmentAmount, mcurAmountOfCredit, -mcurResidual, CType(menuInstallmentDue, DueDate), 0.1) * dblModifiedRate * 100
             Case InterestMethodEnum.Quarterly_Interest
-                dblModifiedRate = 4 * dblYearAdjust
+                dblModifiedRate = 3 * dblYearAdjust
                 CalcInterestRate = Rate(mlngPeriods, -curInstallmentAmount, mcurAmountOfCredit, -mcurResidual, CType(menuInstallmentDue, DueDate), 0.1) * dblModifiedRate * 100
             Case InterestMethodEnum.Monthly_Interest_4
-                dblModifiedRate = 3 * dblYearAdjust
+                dblModifiedRate = 4 * dblYearAdjust
                 CalcInterestRate = Rate(mlngPeriods, -curInstallmentAmount, mcurAmountOfCredit, -mcurResidual, CType(menuInstallmentDue, DueDate), 0.1) * dblModifiedRate * 100
             Case InterestMethodEnum.Semi_Yearly_Interest
                 dblModifiedRate = 6 * dblYearAdjust

@@ -79,7 +79,7 @@ Partial Public Class Loan
 
                 ' DateInterval.Year counts calendar-year boundaries crossed, so two dates one day
                 ' apart on either side of a year end count as 1 year, or 0.5 half-years.
-                CalcIntervals = DateDiff(DateInterval.Year, dteStartOfInterest, CalcInterestEndDate) / 2
+                CalcIntervals = DateDiff(DateInterval.Year, dteStartOfInterest, CalcInterestEndDate) * 2
 
             Case InterestMethodEnum.Yearly_Interest
 

@@ -663,6 +663,7 @@ CalcPrincipalDueUpTo_Error:
         'what is collected (payments) from the installments that were expected to be
         'collected till date
         CalcTotalArrears = CalcTotalArrearsUpTo(mlngPeriods)
+        Exit Function
 
 CalcTotalArrears_Error:
         SetError(Err, "CalcTotalArrears", False)
