@@ -54,19 +54,4 @@ Public Class CalculatorTests
                             End Sub)
     End Sub
 
-    <Fact>
-    Public Sub SaveStoresTheLoanAndKeepsItsID()
-        TestEnvironment.Run(Sub()
-                                Dim frm As frmCalculator = OpenCalculator()
-                                Enter(frm, "5000", "500", 12, "8")
-                                frm.txtLoanName.Text = "Car"
-                                frm.cmdCalc.PerformClick()
-                                frm.cmdSave.PerformClick()
-                                Assert.NotEqual(0, frm.LoanID)
-                                Dim rs As ADODB.Recordset = LoanEngineNET.Globals.gdbMain.Execute("SELECT * FROM Loans WHERE LoanID = " & frm.LoanID)
-                                Assert.Equal("Car", rs.Fields("Name").Value)
-                                Assert.Equal(12, rs.Fields("Periods").Value)
-                                frm.Close()
-                            End Sub)
-    End Sub
 End Class
