@@ -7,6 +7,7 @@ Public Class CalculatorTests
     ''' <summary>Shows a new calculator on a new database and lets its first Activated load it.</summary>
     Private Function OpenCalculator() As frmCalculator
         TestEnvironment.NewDatabase()
+        Dim objFirst As New Loan
         Dim frm As New frmCalculator
         frm.Show()
         frm.Activate()
