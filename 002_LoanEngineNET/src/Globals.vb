@@ -1,7 +1,8 @@
 Option Explicit On
 ''' <summary>
 ''' The library's shared state: the open connection every data class works through, how it was
-''' made, and the registry names InitVariables sets.
+''' made, and the registry names InitVariables sets. The record-lock keys start with InitVariables'
+''' names, so a connection made before the first loan object releases the locks left under them.
 ''' </summary>
 Module Globals
     Public gdbMain As ADODB.Connection
@@ -9,7 +10,7 @@ Module Globals
     Public gstrProvider As String
     Public gstrAuthenticatedUser As String
     Public gblnIgnoreSyncErrors As Boolean
-    Public gstrRegRootKey As String
-    Public gstrRegAppKey As String
+    Public gstrRegRootKey As String = gcstApplicationKey
+    Public gstrRegAppKey As String = "Loan Engine VB.NET"
     Public gstrRegAppTitle As String
 End Module
