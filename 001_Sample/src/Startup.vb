@@ -7,12 +7,25 @@ Module Startup
 
     <STAThread()> _
     Public Sub Main()
+        AddHandler Application.Idle, AddressOf EnableTopDialog
         Dim dlgDatabase As New frmDatabase
         dlgDatabase.ShowDialog()
         If dlgDatabase.Cancelled Then Exit Sub
 
         ConnectDatabase()
         frmCalculator.ShowDialog()
+    End Sub
+
+    ''' <summary>
+    ''' Mono gives back the forms a dialog disabled only when the dialog is closed, and these dialogs
+    ''' (licence, fees, insurances) end hidden: the innermost dialog still shown is enabled again.
+    ''' </summary>
+    Private Sub EnableTopDialog(ByVal sender As Object, ByVal e As EventArgs)
+        Dim dialog As Form = Nothing
+        For Each f As Form In Application.OpenForms
+            If f.Visible AndAlso f.Modal Then dialog = f
+        Next
+        If dialog IsNot Nothing AndAlso Not dialog.Enabled Then dialog.Enabled = True
     End Sub
 
     ''' <summary>

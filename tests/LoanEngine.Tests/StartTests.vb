@@ -24,4 +24,60 @@ Public Class StartTests
                                 Assert.NotNull(objLoan)
                             End Sub)
     End Sub
+
+    ''' <summary>
+    ''' The program's start as a user goes through it: the Database dialog with a new file, Yes to
+    ''' create it, the licence dialog again on a later start (Try It), then a calculator that takes
+    ''' input, Calculate and Cancel, which ends the program.
+    ''' </summary>
+    <Fact>
+    Public Sub StartCreatesTheDatabaseAndOpensAWorkingCalculator()
+        Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "loanengine-tests", Guid.NewGuid().ToString("N")) & IO.Path.DirectorySeparatorChar
+        Dim blnEnabled As Boolean
+        Dim intRows As Integer
+        Dim intTicks As Integer
+        TestEnvironment.Run(Sub()
+                                IO.Directory.CreateDirectory(folder)
+                                TestEnvironment.NewStart()
+                                Dim tmr As New Windows.Forms.Timer With {.Interval = 300}
+                                AddHandler tmr.Tick, Sub()
+                                                         intTicks += 1
+                                                         Dim f As Windows.Forms.Form = Nothing
+                                                         For Each shown As Windows.Forms.Form In Windows.Forms.Application.OpenForms
+                                                             If shown.Visible Then f = shown
+                                                         Next
+                                                         If f Is Nothing Then Exit Sub
+                                                         If intTicks > 200 Then f.Hide() : Exit Sub
+                                                         If TypeOf f Is Sample.frmDatabase Then
+                                                             Dim dlg As Sample.frmDatabase = f
+                                                             dlg.txtServer.Text = folder
+                                                             dlg.txtDatabase.Text = "loans.mdb"
+                                                             dlg.BeginInvoke(New Action(AddressOf dlg.cmdOK.PerformClick))
+                                                         ElseIf f.GetType().Name = "MessageBoxForm" Then
+                                                             For Each c As Windows.Forms.Control In f.Controls
+                                                                 If c.Text.Replace("&", "") = "Yes" Then CType(c, Windows.Forms.Button).PerformClick()
+                                                             Next
+                                                         ElseIf TypeOf f Is Sample.frmCalculator AndAlso (f.Enabled OrElse intTicks > 60) Then
+                                                             tmr.Stop()
+                                                             Dim calc As Sample.frmCalculator = f
+                                                             blnEnabled = calc.Enabled
+                                                             If Not blnEnabled Then calc.Hide() : Exit Sub
+                                                             calc.txtAmount.Text = "10000"
+                                                             calc.txtDeposit.Text = "1000"
+                                                             calc.txtPeriods.Value = 24
+                                                             calc.txtInterest.Text = "9.5"
+                                                             calc.cmdCalc.PerformClick()
+                                                             intRows = calc.lsvInstallments.Items.Count
+                                                             calc.cmdCancel.PerformClick()
+                                                         End If
+                                                     End Sub
+                                tmr.Start()
+                                Sample.Startup.Main()
+                                tmr.Stop()
+                            End Sub)
+        Assert.True(IO.File.Exists(folder & "loans.mdb"))
+        Assert.Equal(folder, GetSetting("Sample", "Settings", "Provider", ""))
+        Assert.True(blnEnabled)
+        Assert.Equal(24, intRows)
+    End Sub
 End Class

@@ -61,6 +61,13 @@ Public Module TestEnvironment
         tmr.Start()
     End Sub
 
+    ''' <summary>What a later start of the program begins with: no licence check made in this process.</summary>
+    Public Sub NewStart()
+        ActiveXLicensing.gblnValidated = False
+        ActiveXLicensing.gblnEvaluation = False
+        ActiveXLicensing.LicenseForm = New frmLicense
+    End Sub
+
     ''' <summary>A new, connected Access database with all tables, in a folder of its own.</summary>
     Public Function NewDatabase() As String
         Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "loanengine-tests", Guid.NewGuid().ToString("N"))
