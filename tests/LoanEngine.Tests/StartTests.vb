@@ -27,7 +27,7 @@ Public Class StartTests
 
     ''' <summary>
     ''' The program's start as a user goes through it: the Database dialog with a new file, Yes to
-    ''' create it, the licence dialog again on a later start (Try It), then a calculator that takes
+    ''' create it (TestEnvironment answers the first button), the licence dialog again on a later start (Try It), then a calculator that takes
     ''' input, Calculate and Cancel, which ends the program.
     ''' </summary>
     <Fact>
@@ -53,10 +53,6 @@ Public Class StartTests
                                                              dlg.txtServer.Text = folder
                                                              dlg.txtDatabase.Text = "loans.mdb"
                                                              dlg.BeginInvoke(New Action(AddressOf dlg.cmdOK.PerformClick))
-                                                         ElseIf f.GetType().Name = "MessageBoxForm" Then
-                                                             For Each c As Windows.Forms.Control In f.Controls
-                                                                 If c.Text.Replace("&", "") = "Yes" Then CType(c, Windows.Forms.Button).PerformClick()
-                                                             Next
                                                          ElseIf TypeOf f Is Sample.frmCalculator AndAlso (f.Enabled OrElse intTicks > 60) Then
                                                              tmr.Stop()
                                                              Dim calc As Sample.frmCalculator = f

@@ -10,8 +10,14 @@ Imports System.Threading
 Public Module TestEnvironment
     Private ReadOnly mQueue As New BlockingCollection(Of Action)
     Private mThread As Thread
-    ''' <summary>The button of the licence dialog that ClickWhenShown presses; Nothing presses none.</summary>
-    Public LicenseButton As String = "cmdTryIt"
+    ''' <summary>
+    ''' The licence dialog's buttons that Answer presses, one each time the dialog shows, in order
+    ''' ("Close" closes it), then Cancel; messages get their first button, input boxes get Typed.
+    ''' </summary>
+    Public LicenseButtons As String = "cmdTryIt"
+    Public Typed As String = ""
+    ''' <summary>The text of every message box shown during the last Run.</summary>
+    Public Messages As New List(Of String)
 
     Public Sub Run(ByVal Work As Action)
         SyncLock mQueue
@@ -32,12 +38,13 @@ Public Module TestEnvironment
         Dim failure As Exception = Nothing
         Using done As New ManualResetEvent(False)
             mQueue.Add(Sub()
+                           Dim tmr As Windows.Forms.Timer = Answer(LicenseButtons.Split(","c))
                            Try
-                               ClickWhenShown()
                                Work()
                            Catch ex As Exception
                                failure = ex
                            Finally
+                               tmr.Dispose()
                                done.Set()
                            End Try
                        End Sub)
@@ -46,20 +53,38 @@ Public Module TestEnvironment
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
 
-    ''' <summary>Watches for the licence dialog and clicks LicenseButton on it.</summary>
-    Private Sub ClickWhenShown()
+    ''' <summary>Answers the licence dialog, its message boxes and input boxes as a user would.</summary>
+    Private Function Answer(ByVal Buttons() As String) As Windows.Forms.Timer
+        Dim intNext As Integer = 0
         Dim tmr As New Windows.Forms.Timer With {.Interval = 200}
+        Messages.Clear()
         AddHandler tmr.Tick, Sub()
-                                 For Each f As Windows.Forms.Form In Windows.Forms.Application.OpenForms
-                                     If f.Name = "frmLicense" AndAlso f.Visible AndAlso LicenseButton IsNot Nothing Then
-                                         tmr.Stop()
-                                         CType(f.Controls.Find(LicenseButton, True)(0), Windows.Forms.Button).PerformClick()
-                                         Exit For
-                                     End If
+                                 Dim f As Windows.Forms.Form = Nothing
+                                 For Each shown As Windows.Forms.Form In Windows.Forms.Application.OpenForms
+                                     If shown.Visible Then f = shown
                                  Next
+                                 If f Is Nothing Then
+                                 ElseIf f.GetType().Name = "MessageBoxForm" Then
+                                     Messages.Add(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
+                                     f.BeginInvoke(New Action(AddressOf CType(f.Controls(0), Windows.Forms.Button).PerformClick))
+                                 ElseIf f.Name = "frmLicense" Then
+                                     Dim strButton As String = If(intNext <= Buttons.GetUpperBound(0), Buttons(intNext), "cmdCancel")
+                                     intNext += 1
+                                     If strButton = "Close" Then
+                                         f.BeginInvoke(New Action(AddressOf f.Close))
+                                     Else
+                                         f.BeginInvoke(New Action(AddressOf CType(f.Controls.Find(strButton, True)(0), Windows.Forms.Button).PerformClick))
+                                     End If
+                                 ElseIf f.AcceptButton IsNot Nothing AndAlso f.Name <> "frmLicense" Then
+                                     For Each c As Windows.Forms.Control In f.Controls
+                                         If TypeOf c Is Windows.Forms.TextBox Then c.Text = Typed
+                                     Next
+                                     f.BeginInvoke(New Action(AddressOf CType(f.AcceptButton, Windows.Forms.Button).PerformClick))
+                                 End If
                              End Sub
         tmr.Start()
-    End Sub
+        Return tmr
+    End Function
 
     ''' <summary>What a later start of the program begins with: no licence check made in this process.</summary>
     Public Sub NewStart()

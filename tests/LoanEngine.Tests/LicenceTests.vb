@@ -1,0 +1,75 @@
+Option Strict Off
+
+''' <summary>
+''' The licence check behind every data object, each case a later start of the program (a first
+''' start is in StartTests) answered through the licence dialog's own buttons.
+''' </summary>
+Public Class LicenceTests
+    Private Const cstEvaluationKey As String = "Software\MIROVAN Components\8a04ca07-7ee6-498e-8c44-6d941346072a"
+
+    ''' <summary>Starts again, presses Buttons on the licence dialog and creates a Loan; gives the error, or "".</summary>
+    Private Function StartWith(ByVal Buttons As String) As String
+        Dim strError As String = ""
+        TestEnvironment.LicenseButtons = Buttons
+        Try
+            TestEnvironment.Run(Sub()
+                                    TestEnvironment.NewStart()
+                                    TestEnvironment.NewDatabase()
+                                    Try
+                                        Dim objLoan As New Loan
+                                    Catch ex As Exception
+                                        strError = ex.Message
+                                    End Try
+                                End Sub)
+        Finally
+            TestEnvironment.LicenseButtons = "cmdTryIt"
+        End Try
+        Return strError
+    End Function
+
+    <Fact>
+    Public Sub CancelOrClosingTheDialogRefuses()
+        StartWith("cmdTryIt")
+        Assert.Contains("Cannot Validate License Information", StartWith("cmdCancel"))
+        Assert.Contains("Cannot Validate License Information", StartWith("Close"))
+        Assert.Equal("", StartWith("cmdTryIt"))
+    End Sub
+
+    <Fact>
+    Public Sub BuyActivateAndReinstallAreAnsweredUnpaidAndRefused()
+        TestEnvironment.Typed = "LOANENG-0000"
+        For Each strButton As String In New String() {"cmdOK", "cmdActivate", "cmdReInstall"}
+            Assert.Contains("Cannot Validate License Information", StartWith(strButton))
+            If strButton = "cmdActivate" Then Assert.Contains(TestEnvironment.Messages, Function(m) m.StartsWith("Product activation for Loan Engine for VB.NET failed"))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub HelpShowsItsTextAndLeavesTheDialogOpen()
+        Assert.Equal("", StartWith("cmdHelp,cmdTryIt"))
+        Assert.Contains(TestEnvironment.Messages, Function(m) m.StartsWith("To purchase Loan Engine for VB.NET click the 'Buy It' button"))
+    End Sub
+
+    ''' <summary>
+    ''' Sets the stored first-use date 29 days back, as the library writes it, then starts again:
+    ''' the dialog says the evaluation expired, Try It is disabled, and the check refuses. The machine's evaluation is then removed, so later tests start anew.
+    ''' </summary>
+    <Fact>
+    Public Sub EvaluationIsRefusedAfterTwentyEightDays()
+        StartWith("cmdTryIt")
+        Dim strError As String = ""
+        TestEnvironment.Run(Sub()
+                                Dim crypto As New CryptoAPI
+                                Dim strName As String = GetType(CryptoAPI).Assembly.GetType("LoanEngineNET.ActiveXLicensing").GetField("cstRegEnFirstUseDate", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+                                Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(cstEvaluationKey, True)
+                                    key.SetValue(crypto.Encrypt(strName, "ENCRYPTION-KEY-PLACEHOLDER"), crypto.Encrypt(CStr(Today.AddDays(-29)), "ENCRYPTION-KEY-PLACEHOLDER"))
+                                End Using
+                            End Sub)
+        Try
+            strError = StartWith("cmdTryIt")
+        Finally
+            TestEnvironment.Run(Sub() Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree(cstEvaluationKey))
+        End Try
+        Assert.Contains("Cannot Validate License Information", strError)
+    End Sub
+End Class
