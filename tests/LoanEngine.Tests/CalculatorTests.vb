@@ -55,4 +55,22 @@ Public Class CalculatorTests
                             End Sub)
     End Sub
 
+    <Fact>
+    Public Sub SaveKeepsTheLoanIDAndRefreshReadsItBack()
+        TestEnvironment.Run(Sub()
+                                Dim frm As frmCalculator = OpenCalculator()
+                                Enter(frm, "10000", "1000", 24, "9.5")
+                                frm.txtLoanName.Text = "Car"
+                                frm.cmdCalc.PerformClick()
+                                frm.cmdSave.PerformClick()
+                                Assert.NotEqual(0, frm.LoanID)
+                                Assert.Equal(1, New IADOUtils().GetRecordCount("Loans", "LoanID = " & frm.LoanID))
+                                frm.cmdClear.PerformClick()
+                                frm.cmdRefresh.PerformClick()
+                                Assert.Equal("Car", frm.txtLoanName.Text)
+                                Assert.Equal(24, frm.lsvInstallments.Items.Count)
+                                frm.Close()
+                            End Sub)
+    End Sub
+
 End Class

@@ -24,6 +24,11 @@ Public Class LicenceTests
         Finally
             TestEnvironment.LicenseButtons = "cmdTryIt"
         End Try
+        ' Leaves the check passed, as the other tests expect it, and this start's messages.
+        Dim lstMessages As New List(Of String)(TestEnvironment.Messages)
+        If Buttons <> "cmdTryIt" Then StartWith("cmdTryIt")
+        TestEnvironment.Messages.Clear()
+        TestEnvironment.Messages.AddRange(lstMessages)
         Return strError
     End Function
 
@@ -52,7 +57,8 @@ Public Class LicenceTests
 
     ''' <summary>
     ''' Sets the stored first-use date 29 days back, as the library writes it, then starts again:
-    ''' the dialog says the evaluation expired, Try It is disabled, and the check refuses. The machine's evaluation is then removed, so later tests start anew.
+    ''' the dialog says the evaluation expired, Try It is disabled, and the check refuses. The
+    ''' evaluation is then removed from this machine, and a new one begins for the other tests.
     ''' </summary>
     <Fact>
     Public Sub EvaluationIsRefusedAfterTwentyEightDays()
@@ -68,7 +74,11 @@ Public Class LicenceTests
         Try
             strError = StartWith("cmdTryIt")
         Finally
-            TestEnvironment.Run(Sub() Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree(cstEvaluationKey))
+            TestEnvironment.Run(Sub()
+                                    Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree(cstEvaluationKey)
+                                    DeleteSetting(IO.Path.GetFileName(cstEvaluationKey))
+                                End Sub)
+            StartWith("cmdTryIt")
         End Try
         Assert.Contains("Cannot Validate License Information", strError)
     End Sub

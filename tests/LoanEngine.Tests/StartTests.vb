@@ -19,6 +19,7 @@ Public Class StartTests
     <Fact>
     Public Sub FirstLoanPassesTheLicenceCheckThroughTryIt()
         TestEnvironment.Run(Sub()
+                                TestEnvironment.NewStart()
                                 TestEnvironment.NewDatabase()
                                 Dim objLoan As New Loan
                                 Assert.NotNull(objLoan)
