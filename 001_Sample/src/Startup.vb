@@ -18,14 +18,18 @@ Module Startup
 
     ''' <summary>
     ''' Mono gives back the forms a dialog disabled only when the dialog is closed, and these dialogs
-    ''' (licence, fees, insurances) end hidden: the innermost dialog still shown is enabled again.
+    ''' (licence, fees, insurances) end hidden: the innermost dialog still shown, and the windows
+    ''' opened after it, are enabled again.
     ''' </summary>
     Private Sub EnableTopDialog(ByVal sender As Object, ByVal e As EventArgs)
-        Dim dialog As Form = Nothing
+        Dim front As New List(Of Form)
         For Each f As Form In Application.OpenForms
-            If f.Visible AndAlso f.Modal Then dialog = f
+            If f.Visible AndAlso f.Modal Then front.Clear()
+            If f.Visible Then front.Add(f)
         Next
-        If dialog IsNot Nothing AndAlso Not dialog.Enabled Then dialog.Enabled = True
+        For Each f As Form In front
+            If Not f.Enabled Then f.Enabled = True
+        Next
     End Sub
 
     ''' <summary>

@@ -2,75 +2,290 @@ Option Strict Off
 Imports System.Windows.Forms
 Imports Sample
 
-''' <summary>The Loan Calculator's buttons, driven through the form's own controls.</summary>
+''' <summary>
+''' The Loan Calculator's buttons, each from the program's start (Sub Main) on a new database,
+''' driven through the windows' own controls.
+''' </summary>
 Public Class CalculatorTests
-    ''' <summary>Shows a new calculator on a new database and lets its first Activated load it.</summary>
-    Private Function OpenCalculator() As frmCalculator
-        TestEnvironment.NewDatabase()
-        Dim objFirst As New Loan
-        Dim frm As New frmCalculator
-        frm.Show()
-        frm.Activate()
-        For i As Integer = 1 To 20
-            Application.DoEvents()
-            Threading.Thread.Sleep(50)
-        Next
-        Return frm
-    End Function
+    ''' <summary>
+    ''' Runs Steps one a tick on the window named WindowName while it is the one in front and not
+    ''' busy filling its lists.
+    ''' </summary>
+    Private Sub Drive(ByVal WindowName As String, ByVal ParamArray Steps() As Action(Of Form))
+        Dim intNext As Integer = 0
+        Dim tmr As New Timer With {.Interval = 200}
+        AddHandler tmr.Tick, Sub()
+                                 Dim f As Form = Nothing
+                                 For Each shown As Form In Application.OpenForms
+                                     If shown.Visible Then f = shown
+                                 Next
+                                 If f Is Nothing OrElse f.Name <> WindowName OrElse Not f.Enabled OrElse Cursor.Current Is Cursors.WaitCursor Then Exit Sub
+                                 If intNext > Steps.GetUpperBound(0) Then tmr.Dispose() : Exit Sub
+                                 Dim stp As Action(Of Form) = Steps(intNext)
+                                 intNext += 1
+                                 f.BeginInvoke(New Action(Sub() stp(f)))
+                             End Sub
+        tmr.Start()
+    End Sub
 
-    Private Sub Enter(ByVal frm As frmCalculator, ByVal Amount As String, ByVal Deposit As String, ByVal Periods As Integer, ByVal Rate As String)
+    ''' <summary>
+    ''' Starts the program on a new Access database (OK in the Database dialog) and runs Steps on
+    ''' the calculator; the last step ends the program (Cancel or Save). The next start gets a new
+    ''' calculator window, as a new run of the program would.
+    ''' </summary>
+    Private Sub RunCalculator(ByVal ParamArray Steps() As Action(Of frmCalculator))
+        Dim strFile As String = TestEnvironment.NewDatabase()
+        SaveSetting("Sample", "Settings", "SQL Database", "0")
+        SaveSetting("Sample", "Settings", "Use Connection String", "0")
+        SaveSetting("Sample", "Settings", "Provider", IO.Path.GetDirectoryName(strFile) & IO.Path.DirectorySeparatorChar)
+        SaveSetting("Sample", "Settings", "DatabaseName", IO.Path.GetFileName(strFile))
+        Drive("frmDatabase", Sub(f) CType(f, frmDatabase).cmdOK.PerformClick())
+        Drive("frmCalculator", Steps.Select(Function(stp) New Action(Of Form)(Sub(f) stp(f))).ToArray())
+        Startup.Main()
+        Sample.My.MyProject.Forms.frmCalculator = Nothing
+    End Sub
+
+    Private Shared Sub Enter(ByVal frm As frmCalculator, ByVal Amount As String, ByVal Deposit As String, ByVal Periods As Integer, ByVal Rate As String)
         frm.txtAmount.Text = Amount
         frm.txtDeposit.Text = Deposit
         frm.txtPeriods.Value = Periods
         frm.txtInterest.Text = Rate
     End Sub
 
+    Private Shared Function Find(ByVal f As Form, ByVal Name As String) As Control
+        Return f.Controls.Find(Name, True)(0)
+    End Function
+
     <Fact>
     Public Sub CalculateFillsTheScheduleAndEveryResult()
-        TestEnvironment.Run(Sub()
-                                Dim frm As frmCalculator = OpenCalculator()
-                                Enter(frm, "10000", "1000", 24, "9.5")
-                                frm.cmdCalc.PerformClick()
-                                Assert.Equal(24, frm.lsvInstallments.Items.Count)
-                                Assert.NotEqual("", frm.txtNormalInstallment.Text)
-                                Assert.NotEqual("", frm.txtAPR.Text)
-                                frm.Close()
-                            End Sub)
+        Dim intRows As Integer
+        Dim strResults As String = ""
+        TestEnvironment.Run(Sub() RunCalculator(Sub(frm)
+                                                    Enter(frm, "10000", "1000", 24, "9.5")
+                                                    frm.cmdCalc.PerformClick()
+                                                    intRows = frm.lsvInstallments.Items.Count
+                                                    strResults = String.Join("|", frm.txtCharges.Text, frm.txtBalance.Text, frm.txtTotalChargeForCredit.Text, frm.txtAmountOfCredit.Text, frm.txtTotalAmountPayable.Text, frm.txtProfileTotal.Text, frm.txtAPR.Text, frm.txtFirstInstallment.Text, frm.txtNormalInstallment.Text, frm.txtFinalInstallment.Text)
+                                                    frm.cmdCancel.PerformClick()
+                                                End Sub))
+        Assert.Equal(24, intRows)
+        ' 9000 over 24 months at 9.5% a year: 413.23 a month, the last one taking the rounding.
+        Assert.Equal("917.53|9917.53|917.53|9000.00|11917.53|9917.53|09.9|413.23|413.23|413.24", strResults)
     End Sub
 
     <Fact>
     Public Sub BlankAmountLeavesTheOldResultsAndClearEmptiesThem()
+        Dim strNormal As String = ""
+        Dim strAfterBlank As String = Nothing
+        Dim intRows As Integer = -1
+        TestEnvironment.Run(Sub() RunCalculator(Sub(frm)
+                                                    Enter(frm, "10000", "0", 12, "10")
+                                                    frm.cmdCalc.PerformClick()
+                                                    strNormal = frm.txtNormalInstallment.Text
+                                                    frm.txtAmount.Text = ""
+                                                    frm.cmdCalc.PerformClick()
+                                                    strAfterBlank = frm.txtNormalInstallment.Text
+                                                    frm.cmdClear.PerformClick()
+                                                    intRows = frm.lsvInstallments.Items.Count + frm.txtNormalInstallment.Text.Length
+                                                    frm.cmdCancel.PerformClick()
+                                                End Sub))
+        Assert.NotEqual("", strNormal)
+        Assert.Equal(strNormal, strAfterBlank)
+        Assert.Equal(0, intRows)
+    End Sub
+
+    <Fact>
+    Public Sub AprShowsItsMessage()
+        TestEnvironment.Run(Sub() RunCalculator(Sub(frm)
+                                                    Enter(frm, "10000", "1000", 24, "9.5")
+                                                    frm.cmdCalc.PerformClick()
+                                                    frm.cmdAPR.PerformClick()
+                                                End Sub,
+                                                Sub(frm) frm.cmdCancel.PerformClick()))
+        Assert.Contains(TestEnvironment.Messages, Function(m) m.StartsWith("The APR is 9.9"))
+    End Sub
+
+    <Fact>
+    Public Sub UpFrontTotalFromTheInputBoxIsCalculatedIn()
+        Dim strUpFront As String = ""
+        Dim strNormal As String = ""
+        TestEnvironment.Typed = "2"
+        TestEnvironment.Run(Sub() RunCalculator(Sub(frm)
+                                                    Enter(frm, "10000", "1000", 24, "9.5")
+                                                    frm.cmdCalc.PerformClick()
+                                                    frm.cmdCalcUpFront.PerformClick()
+                                                    strUpFront = frm.txtUpFrontTotal.Text
+                                                    strNormal = frm.txtNormalInstallment.Text
+                                                    frm.cmdCancel.PerformClick()
+                                                End Sub))
+        ' Two of the new normal installments are paid up front.
+        Assert.InRange(Val(strUpFront) - 2 * Val(strNormal), -0.05, 0.05)
+        Assert.True(Val(strNormal) < 413.23, strNormal)
+    End Sub
+
+    <Fact>
+    Public Sub BalloonAmountIsGivenForThePeriodShown()
+        Dim strBalloon As String = ""
+        Dim intRows As Integer
+        TestEnvironment.Run(Sub() RunCalculator(Sub(frm)
+                                                    Enter(frm, "10000", "1000", 24, "9.5")
+                                                    frm.cmdCalc.PerformClick()
+                                                    frm.chkBalloonPayment.CheckState = CheckState.Checked
+                                                    frm.txtBalloonPeriod.Text = "12"
+                                                    frm.cmdCalcBalloon.PerformClick()
+                                                    strBalloon = frm.txtBalloonPayment.Text
+                                                    frm.cmdCalc.PerformClick()
+                                                    intRows = frm.lsvInstallments.Items.Count
+                                                    frm.cmdCancel.PerformClick()
+                                                End Sub))
+        Assert.True(Val(strBalloon) > 4000 AndAlso Val(strBalloon) < 5000, strBalloon)
+        Assert.Equal(13, intRows)
+    End Sub
+
+    <Fact>
+    Public Sub AmortizationWindowHasOneRowAPeriod()
+        Dim lstRows As New List(Of String)
         TestEnvironment.Run(Sub()
-                                Dim frm As frmCalculator = OpenCalculator()
-                                Enter(frm, "10000", "0", 12, "10")
-                                frm.cmdCalc.PerformClick()
-                                Dim strNormal As String = frm.txtNormalInstallment.Text
-                                frm.txtAmount.Text = ""
-                                frm.cmdCalc.PerformClick()
-                                Assert.Equal(strNormal, frm.txtNormalInstallment.Text)
-                                frm.cmdClear.PerformClick()
-                                Assert.Equal("", frm.txtNormalInstallment.Text)
-                                Assert.Equal(0, frm.lsvInstallments.Items.Count)
-                                frm.Close()
+                                Drive("frmAmortization", Sub(f)
+                                                             For Each itm As ListViewItem In CType(Find(f, "lsvItems"), ListView).Items
+                                                                 lstRows.Add(String.Join("|", itm.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(x) x.Text)))
+                                                             Next
+                                                             f.Close()
+                                                         End Sub)
+                                RunCalculator(Sub(frm)
+                                                  Enter(frm, "10000", "1000", 24, "9.5")
+                                                  frm.cmdCalc.PerformClick()
+                                                  frm.cmdAmortization.PerformClick()
+                                              End Sub,
+                                              Sub(frm) frm.cmdCancel.PerformClick())
                             End Sub)
+        Assert.Equal(24, lstRows.Count)
+        Assert.StartsWith("1|", lstRows(0))
+        Assert.Contains("413.23", lstRows(0))
+    End Sub
+
+    <Fact>
+    Public Sub CustomInstallmentsAreAddedToTheCalculatorsList()
+        Dim strBefore As String = ""
+        Dim strAfter As String = ""
+        TestEnvironment.Run(Sub()
+                                Drive("frmCustomInstallments", Sub(f)
+                                                                   Find(f, "txtName").Text = "Bonus"
+                                                                   Find(f, "txtAmount").Text = "500"
+                                                                   CType(Find(f, "txtStart"), NumericUpDown).Value = 6
+                                                                   CType(Find(f, "txtNumberOfInstallment"), NumericUpDown).Value = 2
+                                                                   CType(Find(f, "cmdOK"), Button).PerformClick()
+                                                               End Sub)
+                                RunCalculator(Sub(frm)
+                                                  Enter(frm, "10000", "1000", 24, "9.5")
+                                                  frm.cmdCalc.PerformClick()
+                                                  strBefore = frm.lsvInstallments.Items(5).SubItems(1).Text
+                                                  frm.cmdInstallments.PerformClick()
+                                              End Sub,
+                                              Sub(frm)
+                                                  strAfter = frm.lsvInstallments.Items(5).SubItems(1).Text
+                                                  frm.cmdCancel.PerformClick()
+                                              End Sub)
+                            End Sub)
+        ' Periods 6 and 7 each take the 500 on top of the normal installment.
+        Assert.Equal("413.23", strBefore)
+        Assert.Equal(Val(strBefore) + 500, Val(strAfter), 2)
+    End Sub
+
+    ''' <summary>
+    ''' The Fees or Insurances window from the calculator's button: an item added, a zero amount not
+    ''' added, the list reloaded, an edit; the next Calculate includes it; then it is deleted.
+    ''' </summary>
+    Private Sub ItemsWindowChangesTheLoan(ByVal WindowName As String, ByVal AmountBox As String, ByVal Button As String)
+        Dim intRows As Integer
+        Dim intRowsAfterDelete As Integer = -1
+        Dim strCharge As String = ""
+        Dim curBefore, curWith, curAfter, curItems As Decimal
+        Dim lstWindow As New List(Of Action(Of Form))
+        lstWindow.Add(Sub(f) CType(Find(f, "cmdAdd"), Button).PerformClick())
+        lstWindow.Add(Sub(f)
+                          Find(f, "cboItem").Text = "Admin"
+                          CType(Find(f, AmountBox), NumericUpDown).Value = 100
+                          CType(Find(f, "_cmdTick_1"), Button).PerformClick()
+                          CType(Find(f, "cmdAdd"), Button).PerformClick()
+                          CType(Find(f, AmountBox), NumericUpDown).Value = 0
+                          CType(Find(f, "_cmdTick_1"), Button).PerformClick()
+                          CType(Find(f, "_cmdTick_0"), Button).PerformClick()
+                          Dim lsv As ListView = Find(f, "lsvItems")
+                          intRows = lsv.Items.Count
+                          lsv.Items(0).Selected = True
+                          lsv.Items(0).Focused = True
+                          CType(Find(f, "cmdEdit"), Button).PerformClick()
+                          CType(Find(f, AmountBox), NumericUpDown).Value = 150
+                          CType(Find(f, "_cmdTick_1"), Button).PerformClick()
+                          strCharge = lsv.Items(0).SubItems(1).Text
+                          CType(Find(f, "cmdClose"), Button).PerformClick()
+                      End Sub)
+        lstWindow.Add(Sub(f)
+                          Dim lsv As ListView = Find(f, "lsvItems")
+                          lsv.Items(0).Selected = True
+                          lsv.Items(0).Focused = True
+                          CType(Find(f, "cmdMinus"), Button).PerformClick()
+                      End Sub)
+        lstWindow.Add(Sub(f)
+                          intRowsAfterDelete = CType(Find(f, "lsvItems"), ListView).Items.Count
+                          CType(Find(f, "cmdClose"), Button).PerformClick()
+                      End Sub)
+        Drive(WindowName, lstWindow.ToArray())
+        RunCalculator(Sub(frm)
+                          Enter(frm, "10000", "1000", 24, "9.5")
+                          frm.cmdCalc.PerformClick()
+                          curBefore = frm.TheLoan.TotalChargeForCredit
+                          CType(Find(frm, Button), Button).PerformClick()
+                      End Sub,
+                      Sub(frm)
+                          frm.cmdCalc.PerformClick()
+                          curWith = frm.TheLoan.TotalChargeForCredit
+                          curItems = frm.TheLoan.TotalFees + frm.TheLoan.TotalInsurances
+                          CType(Find(frm, Button), Button).PerformClick()
+                      End Sub,
+                      Sub(frm)
+                          frm.cmdCalc.PerformClick()
+                          curAfter = frm.TheLoan.TotalChargeForCredit
+                          frm.cmdCancel.PerformClick()
+                      End Sub)
+        Assert.Equal(1, intRows)
+        Assert.Equal("150.00", strCharge)
+        Assert.Equal(150D, curItems)
+        Assert.True(curWith >= curBefore + 150D, curWith.ToString())
+        Assert.Equal(0, intRowsAfterDelete)
+        Assert.Equal(curBefore, curAfter)
+    End Sub
+
+    <Fact>
+    Public Sub FeesWindowAddsEditsAndDeletesFees()
+        TestEnvironment.Run(Sub() ItemsWindowChangesTheLoan("frmFees", "txtFee", "cmdFees"))
+    End Sub
+
+    <Fact>
+    Public Sub InsurancesWindowAddsEditsAndDeletesPremiums()
+        TestEnvironment.Run(Sub() ItemsWindowChangesTheLoan("frmInsurances", "txtInsurance", "cmdInsurances"))
     End Sub
 
     <Fact>
     Public Sub SaveKeepsTheLoanIDAndRefreshReadsItBack()
-        TestEnvironment.Run(Sub()
-                                Dim frm As frmCalculator = OpenCalculator()
-                                Enter(frm, "10000", "1000", 24, "9.5")
-                                frm.txtLoanName.Text = "Car"
-                                frm.cmdCalc.PerformClick()
-                                frm.cmdSave.PerformClick()
-                                Assert.NotEqual(0, frm.LoanID)
-                                Assert.Equal(1, New IADOUtils().GetRecordCount("Loans", "LoanID = " & frm.LoanID))
-                                frm.cmdClear.PerformClick()
-                                frm.cmdRefresh.PerformClick()
-                                Assert.Equal("Car", frm.txtLoanName.Text)
-                                Assert.Equal(24, frm.lsvInstallments.Items.Count)
-                                frm.Close()
-                            End Sub)
+        Dim intLoanID As Integer
+        Dim strName As String = ""
+        Dim intRows As Integer
+        TestEnvironment.Run(Sub() RunCalculator(Sub(frm)
+                                                    Enter(frm, "10000", "1000", 24, "9.5")
+                                                    frm.txtLoanName.Text = "Car"
+                                                    frm.cmdCalc.PerformClick()
+                                                    frm.cmdSave.PerformClick()
+                                                    intLoanID = frm.LoanID
+                                                    frm.cmdClear.PerformClick()
+                                                    frm.cmdRefresh.PerformClick()
+                                                    strName = frm.txtLoanName.Text
+                                                    intRows = frm.lsvInstallments.Items.Count
+                                                End Sub))
+        Assert.NotEqual(0, intLoanID)
+        TestEnvironment.Run(Sub() Assert.Equal(1, New IADOUtils().GetRecordCount("Loans", "LoanID = " & intLoanID & " AND Name = 'Car'")))
+        Assert.Equal("Car", strName)
+        Assert.Equal(24, intRows)
     End Sub
 
 End Class

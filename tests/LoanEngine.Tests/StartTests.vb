@@ -71,6 +71,7 @@ Public Class StartTests
                                 tmr.Start()
                                 Sample.Startup.Main()
                                 tmr.Stop()
+                                Sample.My.MyProject.Forms.frmCalculator = Nothing
                             End Sub)
         Assert.True(IO.File.Exists(folder & "loans.mdb"))
         Assert.Equal(folder, GetSetting("Sample", "Settings", "Provider", ""))
