@@ -192,20 +192,24 @@ Public Class CalculatorTests
     End Sub
 
     ''' <summary>
-    ''' The Fees or Insurances window from the calculator's button: an item added, a zero amount not
-    ''' added, the list reloaded, an edit; the next Calculate includes it; then it is deleted.
+    ''' The Fees or Insurances window from the calculator's button: a stored default (SaveDefault)
+    ''' picked and added, a zero amount not added, the list reloaded, an edit; the next Calculate
+    ''' includes it; then it is deleted.
     ''' </summary>
-    Private Sub ItemsWindowChangesTheLoan(ByVal WindowName As String, ByVal AmountBox As String, ByVal Button As String)
+    Private Sub ItemsWindowChangesTheLoan(ByVal WindowName As String, ByVal AmountBox As String, ByVal Button As String, ByVal SaveDefault As Action)
         Dim intRows As Integer
+        Dim strPicked As String = ""
         Dim intRowsAfterDelete As Integer = -1
         Dim strCharge As String = ""
         Dim curBefore, curWith, curAfter, curItems As Decimal
         Dim lstWindow As New List(Of Action(Of Form))
         lstWindow.Add(Sub(f) CType(Find(f, "cmdAdd"), Button).PerformClick())
         lstWindow.Add(Sub(f)
-                          Find(f, "cboItem").Text = "Admin"
-                          CType(Find(f, AmountBox), NumericUpDown).Value = 100
+                          CType(Find(f, "cboItem"), ComboBox).SelectedIndex = 0
                           CType(Find(f, "_cmdTick_1"), Button).PerformClick()
+                          With CType(Find(f, "lsvItems"), ListView).Items(0)
+                              strPicked = .Text & "|" & .SubItems(1).Text & "|" & .SubItems(2).Text
+                          End With
                           CType(Find(f, "cmdAdd"), Button).PerformClick()
                           CType(Find(f, AmountBox), NumericUpDown).Value = 0
                           CType(Find(f, "_cmdTick_1"), Button).PerformClick()
@@ -235,6 +239,7 @@ Public Class CalculatorTests
                           Enter(frm, "10000", "1000", 24, "9.5")
                           frm.cmdCalc.PerformClick()
                           curBefore = frm.TheLoan.TotalChargeForCredit
+                          SaveDefault()
                           CType(Find(frm, Button), Button).PerformClick()
                       End Sub,
                       Sub(frm)
@@ -248,6 +253,7 @@ Public Class CalculatorTests
                           curAfter = frm.TheLoan.TotalChargeForCredit
                           frm.cmdCancel.PerformClick()
                       End Sub)
+        Assert.Equal("Admin|100.00|Last Installment", strPicked)
         Assert.Equal(1, intRows)
         Assert.Equal("150.00", strCharge)
         Assert.Equal(150D, curItems)
@@ -257,13 +263,19 @@ Public Class CalculatorTests
     End Sub
 
     <Fact>
-    Public Sub FeesWindowAddsEditsAndDeletesFees()
-        TestEnvironment.Run(Sub() ItemsWindowChangesTheLoan("frmFees", "txtFee", "cmdFees"))
+    Public Sub FeesWindowPicksAddsEditsAndDeletesFees()
+        TestEnvironment.Run(Sub() ItemsWindowChangesTheLoan("frmFees", "txtFee", "cmdFees", Sub()
+                                                                                               Dim objDefault As New FeeDefault With {.Name = "Admin", .Charge = 100, .PaidWhen = Loan.PaidWhenEnum.Last_Installment}
+                                                                                               objDefault.Update()
+                                                                                           End Sub))
     End Sub
 
     <Fact>
-    Public Sub InsurancesWindowAddsEditsAndDeletesPremiums()
-        TestEnvironment.Run(Sub() ItemsWindowChangesTheLoan("frmInsurances", "txtInsurance", "cmdInsurances"))
+    Public Sub InsurancesWindowPicksAddsEditsAndDeletesPremiums()
+        TestEnvironment.Run(Sub() ItemsWindowChangesTheLoan("frmInsurances", "txtInsurance", "cmdInsurances", Sub()
+                                                                                                             Dim objDefault As New InsuranceDefault With {.Name = "Admin", .Premium = 100, .PaidWhen = Loan.PaidWhenEnum.Last_Installment}
+                                                                                                             objDefault.Update()
+                                                                                                         End Sub))
     End Sub
 
     <Fact>
