@@ -8,27 +8,6 @@ Imports Sample
 ''' </summary>
 Public Class CalculatorTests
     ''' <summary>
-    ''' Runs Steps one a tick on the window named WindowName while it is the one in front and not
-    ''' busy filling its lists.
-    ''' </summary>
-    Private Sub Drive(ByVal WindowName As String, ByVal ParamArray Steps() As Action(Of Form))
-        Dim intNext As Integer = 0
-        Dim tmr As New Timer With {.Interval = 200}
-        AddHandler tmr.Tick, Sub()
-                                 Dim f As Form = Nothing
-                                 For Each shown As Form In Application.OpenForms
-                                     If shown.Visible Then f = shown
-                                 Next
-                                 If f Is Nothing OrElse f.Name <> WindowName OrElse Not f.Enabled OrElse Cursor.Current Is Cursors.WaitCursor Then Exit Sub
-                                 If intNext > Steps.GetUpperBound(0) Then tmr.Dispose() : Exit Sub
-                                 Dim stp As Action(Of Form) = Steps(intNext)
-                                 intNext += 1
-                                 f.BeginInvoke(New Action(Sub() stp(f)))
-                             End Sub
-        tmr.Start()
-    End Sub
-
-    ''' <summary>
     ''' Starts the program on a new Access database (OK in the Database dialog) and runs Steps on
     ''' the calculator; the last step ends the program (Cancel or Save). The next start gets a new
     ''' calculator window, as a new run of the program would.
@@ -39,8 +18,8 @@ Public Class CalculatorTests
         SaveSetting("Sample", "Settings", "Use Connection String", "0")
         SaveSetting("Sample", "Settings", "Provider", IO.Path.GetDirectoryName(strFile) & IO.Path.DirectorySeparatorChar)
         SaveSetting("Sample", "Settings", "DatabaseName", IO.Path.GetFileName(strFile))
-        Drive("frmDatabase", Sub(f) CType(f, frmDatabase).cmdOK.PerformClick())
-        Drive("frmCalculator", Steps.Select(Function(stp) New Action(Of Form)(Sub(f) stp(f))).ToArray())
+        TestEnvironment.Drive("frmDatabase", Sub(f) CType(f, frmDatabase).cmdOK.PerformClick())
+        TestEnvironment.Drive("frmCalculator", Steps.Select(Function(stp) New Action(Of Form)(Sub(f) stp(f))).ToArray())
         Startup.Main()
         Sample.My.MyProject.Forms.frmCalculator = Nothing
     End Sub
@@ -145,7 +124,7 @@ Public Class CalculatorTests
     Public Sub AmortizationWindowHasOneRowAPeriod()
         Dim lstRows As New List(Of String)
         TestEnvironment.Run(Sub()
-                                Drive("frmAmortization", Sub(f)
+                                TestEnvironment.Drive("frmAmortization", Sub(f)
                                                              For Each itm As ListViewItem In CType(Find(f, "lsvItems"), ListView).Items
                                                                  lstRows.Add(String.Join("|", itm.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(x) x.Text)))
                                                              Next
@@ -168,7 +147,7 @@ Public Class CalculatorTests
         Dim strBefore As String = ""
         Dim strAfter As String = ""
         TestEnvironment.Run(Sub()
-                                Drive("frmCustomInstallments", Sub(f)
+                                TestEnvironment.Drive("frmCustomInstallments", Sub(f)
                                                                    Find(f, "txtName").Text = "Bonus"
                                                                    Find(f, "txtAmount").Text = "500"
                                                                    CType(Find(f, "txtStart"), NumericUpDown).Value = 6
@@ -217,7 +196,7 @@ Public Class CalculatorTests
                           Dim lsv As ListView = Find(f, "lsvItems")
                           intRows = lsv.Items.Count
                           lsv.Items(0).Selected = True
-                          lsv.Items(0).Focused = True
+                          lsv.FocusedItem = lsv.Items(0)
                           CType(Find(f, "cmdEdit"), Button).PerformClick()
                           CType(Find(f, AmountBox), NumericUpDown).Value = 150
                           CType(Find(f, "_cmdTick_1"), Button).PerformClick()
@@ -227,14 +206,14 @@ Public Class CalculatorTests
         lstWindow.Add(Sub(f)
                           Dim lsv As ListView = Find(f, "lsvItems")
                           lsv.Items(0).Selected = True
-                          lsv.Items(0).Focused = True
+                          lsv.FocusedItem = lsv.Items(0)
                           CType(Find(f, "cmdMinus"), Button).PerformClick()
                       End Sub)
         lstWindow.Add(Sub(f)
                           intRowsAfterDelete = CType(Find(f, "lsvItems"), ListView).Items.Count
                           CType(Find(f, "cmdClose"), Button).PerformClick()
                       End Sub)
-        Drive(WindowName, lstWindow.ToArray())
+        TestEnvironment.Drive(WindowName, lstWindow.ToArray())
         RunCalculator(Sub(frm)
                           Enter(frm, "10000", "1000", 24, "9.5")
                           frm.cmdCalc.PerformClick()

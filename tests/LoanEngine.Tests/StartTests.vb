@@ -28,8 +28,9 @@ Public Class StartTests
 
     ''' <summary>
     ''' The program's start as a user goes through it: the Database dialog with a new file, Yes to
-    ''' create it (TestEnvironment answers the first button), the licence dialog again on a later start (Try It), then a calculator that takes
-    ''' input, Calculate and Cancel, which ends the program.
+    ''' create it, the licence dialog again on a later start (Try It), then a calculator that takes
+    ''' input (it is not left disabled behind the licence dialog), Calculate and Cancel, which ends
+    ''' the program.
     ''' </summary>
     <Fact>
     Public Sub StartCreatesTheDatabaseAndOpensAWorkingCalculator()
@@ -40,6 +41,12 @@ Public Class StartTests
         TestEnvironment.Run(Sub()
                                 IO.Directory.CreateDirectory(folder)
                                 TestEnvironment.NewStart()
+                                TestEnvironment.Drive("frmDatabase", Sub(f)
+                                                                         Dim dlg As Sample.frmDatabase = f
+                                                                         dlg.txtServer.Text = folder
+                                                                         dlg.txtDatabase.Text = "loans.mdb"
+                                                                         dlg.cmdOK.PerformClick()
+                                                                     End Sub)
                                 Dim tmr As New Windows.Forms.Timer With {.Interval = 300}
                                 AddHandler tmr.Tick, Sub()
                                                          intTicks += 1
@@ -49,12 +56,7 @@ Public Class StartTests
                                                          Next
                                                          If f Is Nothing Then Exit Sub
                                                          If intTicks > 200 Then f.Hide() : Exit Sub
-                                                         If TypeOf f Is Sample.frmDatabase Then
-                                                             Dim dlg As Sample.frmDatabase = f
-                                                             dlg.txtServer.Text = folder
-                                                             dlg.txtDatabase.Text = "loans.mdb"
-                                                             dlg.BeginInvoke(New Action(AddressOf dlg.cmdOK.PerformClick))
-                                                         ElseIf TypeOf f Is Sample.frmCalculator AndAlso (f.Enabled OrElse intTicks > 60) Then
+                                                         If TypeOf f Is Sample.frmCalculator AndAlso (f.Enabled OrElse intTicks > 60) Then
                                                              tmr.Stop()
                                                              Dim calc As Sample.frmCalculator = f
                                                              blnEnabled = calc.Enabled

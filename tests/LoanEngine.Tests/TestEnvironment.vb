@@ -18,6 +18,8 @@ Public Module TestEnvironment
     Public Typed As String = ""
     ''' <summary>The text of every message box shown during the last Run.</summary>
     Public Messages As New List(Of String)
+    ''' <summary>Set while a click posted by Answer or Drive has not yet begun.</summary>
+    Private mblnPosted As Boolean
 
     Public Sub Run(ByVal Work As Action)
         SyncLock mQueue
@@ -53,38 +55,71 @@ Public Module TestEnvironment
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
 
+    ''' <summary>The window in front: the last one shown, unless a posted click has still to run.</summary>
+    Private Function InFront() As Windows.Forms.Form
+        If mblnPosted Then Return Nothing
+        InFront = Nothing
+        For Each shown As Windows.Forms.Form In Windows.Forms.Application.OpenForms
+            If shown.Visible Then InFront = shown
+        Next
+    End Function
+
+    ''' <summary>Runs Work on the window once this tick is over, as a user's next action.</summary>
+    Private Sub Post(ByVal f As Windows.Forms.Form, ByVal Work As Action)
+        mblnPosted = True
+        f.BeginInvoke(New Action(Sub()
+                                     mblnPosted = False
+                                     Work()
+                                 End Sub))
+    End Sub
+
     ''' <summary>Answers the licence dialog, its message boxes and input boxes as a user would.</summary>
     Private Function Answer(ByVal Buttons() As String) As Windows.Forms.Timer
         Dim intNext As Integer = 0
         Dim tmr As New Windows.Forms.Timer With {.Interval = 200}
         Messages.Clear()
         AddHandler tmr.Tick, Sub()
-                                 Dim f As Windows.Forms.Form = Nothing
-                                 For Each shown As Windows.Forms.Form In Windows.Forms.Application.OpenForms
-                                     If shown.Visible Then f = shown
-                                 Next
+                                 Dim f As Windows.Forms.Form = InFront()
                                  If f Is Nothing Then
                                  ElseIf f.GetType().Name = "MessageBoxForm" Then
                                      Messages.Add(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
-                                     f.BeginInvoke(New Action(AddressOf CType(f.Controls(0), Windows.Forms.Button).PerformClick))
+                                     Post(f, AddressOf CType(f.Controls(0), Windows.Forms.Button).PerformClick)
                                  ElseIf f.Name = "frmLicense" Then
                                      Dim strButton As String = If(intNext <= Buttons.GetUpperBound(0), Buttons(intNext), "cmdCancel")
                                      intNext += 1
                                      If strButton = "Close" Then
-                                         f.BeginInvoke(New Action(AddressOf f.Close))
+                                         Post(f, AddressOf f.Close)
                                      Else
-                                         f.BeginInvoke(New Action(AddressOf CType(f.Controls.Find(strButton, True)(0), Windows.Forms.Button).PerformClick))
+                                         Post(f, AddressOf CType(f.Controls.Find(strButton, True)(0), Windows.Forms.Button).PerformClick)
                                      End If
-                                 ElseIf f.AcceptButton IsNot Nothing AndAlso f.Name <> "frmLicense" Then
+                                 ElseIf f.GetType() Is GetType(Windows.Forms.Form) AndAlso f.AcceptButton IsNot Nothing Then
                                      For Each c As Windows.Forms.Control In f.Controls
                                          If TypeOf c Is Windows.Forms.TextBox Then c.Text = Typed
                                      Next
-                                     f.BeginInvoke(New Action(AddressOf CType(f.AcceptButton, Windows.Forms.Button).PerformClick))
+                                     Post(f, AddressOf CType(f.AcceptButton, Windows.Forms.Button).PerformClick)
                                  End If
                              End Sub
         tmr.Start()
         Return tmr
     End Function
+
+    ''' <summary>
+    ''' Runs Steps one a tick on the window named WindowName while it is the active one in front and
+    ''' not busy filling its lists, as a user acts on what is shown.
+    ''' </summary>
+    Public Sub Drive(ByVal WindowName As String, ByVal ParamArray Steps() As Action(Of Windows.Forms.Form))
+        Dim intNext As Integer = 0
+        Dim tmr As New Windows.Forms.Timer With {.Interval = 200}
+        AddHandler tmr.Tick, Sub()
+                                 Dim f As Windows.Forms.Form = InFront()
+                                 If f Is Nothing OrElse f.Name <> WindowName OrElse Not f.Enabled OrElse Windows.Forms.Form.ActiveForm IsNot f OrElse Windows.Forms.Cursor.Current Is Windows.Forms.Cursors.WaitCursor Then Exit Sub
+                                 If intNext > Steps.GetUpperBound(0) Then tmr.Dispose() : Exit Sub
+                                 Dim stp As Action(Of Windows.Forms.Form) = Steps(intNext)
+                                 intNext += 1
+                                 Post(f, Sub() stp(f))
+                             End Sub
+        tmr.Start()
+    End Sub
 
     ''' <summary>What a later start of the program begins with: no licence check made in this process.</summary>
     Public Sub NewStart()
