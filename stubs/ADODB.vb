@@ -502,7 +502,7 @@ Namespace ADODB
                         Dim decl As String = Nothing
                         If types Is Nothing OrElse Not types.TryGetValue(r.GetName(i), decl) Then decl = r.GetDataTypeName(i)
                         Dim size As Match = Regex.Match(If(decl, ""), "\((\d+)\)")
-                        Fields.List.Add(New Field(Me, i - first, r.GetName(i), AdoType(decl), If(size.Success, CInt(size.Groups(1).Value), 255), 0))
+                        Fields.List.Add(New Field(Me, i - first, r.GetName(i), AdoType(decl), If(size.Success, CInt(size.Groups(1).Value), If(AdoType(decl) = DataTypeEnum.adLongVarWChar, 536870910, 255)), 0))
                     Next
                     While r.Read()
                         Dim row(Fields.Count - 1) As Object

@@ -480,9 +480,9 @@ Module ADOMOD
                 End Select
             Else
                 Select Case varType
-                    ' Left with ActualSize cuts the text to the length ADO reports for the field.
-                    ' For example, an ActualSize of 4 turns "  ABCDEF " into "ABCD".
-                    Case VariantType.String : varField.Value = Left(Trim(CStr(varData)), varField.ActualSize)
+                    ' Left with DefinedSize cuts the text to the length the column holds.
+                    ' For example, a DefinedSize of 4 turns "  ABCDEF " into "ABCD".
+                    Case VariantType.String : varField.Value = Left(Trim(CStr(varData)), varField.DefinedSize)
                     Case Else : varField.Value = varData
                 End Select
             End If
@@ -495,7 +495,7 @@ Module ADOMOD
                 ' string
 
                 ' First right trim the data now to get rid off any trailing zeros
-                varField.Value = Left(Trim(CStr(varData)), varField.ActualSize)
+                varField.Value = Left(Trim(CStr(varData)), varField.DefinedSize)
                 varField.Value = varData
             Else
                 varField.Value = varData

@@ -78,7 +78,7 @@ Module FileSystemMod
 
             'get the value name - this points to the value INSIDE the subkey
             'get the lock table
-            lstrSubkeyAndValue = lRegistryLocksRecordSet.GetValue(lstrSubKeysetNames(lintCount))
+            lstrSubkeyAndValue = lstrSubKeysetNames(lintCount)
 
             ' Text before the first backslash becomes the table and text after it the id, both
             ' trimmed. For example, "Loans\42" splits into "Loans" and "42", and Val later turns
@@ -212,7 +212,7 @@ Module FileSystemMod
 
             'get the value name - this points to the value INSIDE the subkey
             'get the lock table
-            lstrSubkeyAndValue = lRegistryLocksRecordSet.GetValue(lstrSubKeysetNames(lintCount))
+            lstrSubkeyAndValue = lstrSubKeysetNames(lintCount)
 
             ' Same split as for record locks: "Accounts\7" gives the table "Accounts" and the id
             ' "7".

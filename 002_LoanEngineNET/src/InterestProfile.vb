@@ -473,7 +473,7 @@ ErrLabel:
 
         ' Only assigns the SQL text, ordered so the highest ProfileID comes first; the result is
         ' then read through the inherited EOF() and MoveFirst().
-        SQL = "SELECT * FROM InterestProfiles WHERE LoanID = " & LoanID & " ORDER BY ProfileID DESC;"
+        SQL = "SELECT * FROM InterestProfiles WHERE ProfileID IN (SELECT InterestProfileID FROM Loans WHERE LoanID = " & LoanID & ") ORDER BY ProfileID DESC;"
 
         NoMatch = EOF()
         If NoMatch = False Then

@@ -137,10 +137,6 @@ ErrorHandler:
         objInterestProfileTemplate = New InterestProfile
 
         For Each objInterestProfile In List
-            ' A nonzero ProfileID is written onto every item in the collection before saving,
-            ' so the objects in memory keep the new value. Zero leaves each item's own ID
-            ' untouched.
-            If ProfileID Then objInterestProfile.ProfileID = ProfileID
             objInterestProfileTemplate = objInterestProfile.CopyObject
             ' Each item is copied into the template, and the template's Update writes it.
             ' Items are saved one by one, and a failure jumps to the handler, so the remaining

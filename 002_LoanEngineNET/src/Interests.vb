@@ -230,8 +230,9 @@ ErrorHandler:
 
         With gdbMain
             ' The second argument of Execute receives how many rows the statement removed.
-            ' With the default of 0, rows whose LoanID is 0 are targeted.
-            .Execute("DELETE FROM Interests WHERE LoanID = " & LoanID, lngRecordsAffected)
+            ' The argument is a profile ID (Loan.DeleteInterests passes one); with the default of 0,
+            ' rows whose ProfileID is 0 are targeted.
+            .Execute("DELETE FROM Interests WHERE ProfileID = " & LoanID, lngRecordsAffected)
         End With
         ' The result is True only when at least one row was deleted, and False when nothing
         ' matched.

@@ -307,11 +307,6 @@ Public Sub Save(Optional ByRef DefaultID As Integer = 0)
     'Loop over collection members
     For Each efJ In Me.List
         
-        'Set default ID
-        If DefaultID <> 0 Then
-            efJ.DefaultID = DefaultID
-        End If
-        
         f = CType(efJ.CopyObject, LoanDefault)
         f.Update()
         

@@ -13,7 +13,7 @@ Module SettingsMod
     End Sub
 
     Public Sub DeleteSystemSetting(ByRef Section As String, ByRef subkey As String)
-        Registry.LocalMachine.DeleteSubKey(gstrRegRootKey & "\" & gstrRegAppKey & "\" & Section & "\" & subkey)
+        Registry.LocalMachine.OpenSubKey(gstrRegRootKey & "\" & gstrRegAppKey & "\" & Section, True).DeleteValue(subkey, False)
     End Sub
 
     Public Function LoadSystemSetting(ByRef Section As String, ByRef Name As String, Optional ByRef DefaultValue As String = "") As String

@@ -145,7 +145,7 @@ ErrorHandler:
 		' Passing LoanID through CDec and invariant-culture formatting writes the number with a
 		' period decimal separator whatever the machine's locale. A non-numeric LoanID fails here
 		' and comes out as the re-raised error.
-		pStatusCode.SQL = "SELECT * FROM StatusCodes WHERE LoanID = " & CDec(LoanID).ToString(System.Globalization.CultureInfo.InvariantCulture)
+		pStatusCode.SQL = "SELECT * FROM StatusCodes WHERE StatusID IN (SELECT StatusId FROM Loans WHERE LoanID = " & CDec(LoanID).ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
 		If lngLimit <> 0 Then
 			bHasLimit = True
 		End If

@@ -314,8 +314,9 @@ CalcUpFrontTotal_Error:
             Case InterestMethodEnum.Yearly_Interest
                 CalcAnnualInterestFactor = 1
             ' Rule_of_78 is weighted the same as Yearly_Interest, so its rate is treated as
-            ' annual.
-            Case InterestMethodEnum.Rule_of_78
+            ' annual; so are a Variable_Interest profile's rates, which its Default entries take
+            ' from the loan's own rate.
+            Case InterestMethodEnum.Rule_of_78, InterestMethodEnum.Variable_Interest
                 CalcAnnualInterestFactor = 1
         End Select
 
