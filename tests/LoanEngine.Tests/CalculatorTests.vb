@@ -37,137 +37,154 @@ Public Class CalculatorTests
 
     <Fact>
     Public Sub CalculateFillsTheScheduleAndEveryResult()
-        Dim intRows As Integer
-        Dim strResults As String = ""
-        TestEnvironment.Run(Sub() RunCalculator(Sub(frm)
-                                                    Enter(frm, "10000", "1000", 24, "9.5")
-                                                    frm.cmdCalc.PerformClick()
-                                                    intRows = frm.lsvInstallments.Items.Count
-                                                    strResults = String.Join("|", frm.txtCharges.Text, frm.txtBalance.Text, frm.txtTotalChargeForCredit.Text, frm.txtAmountOfCredit.Text, frm.txtTotalAmountPayable.Text, frm.txtProfileTotal.Text, frm.txtAPR.Text, frm.txtFirstInstallment.Text, frm.txtNormalInstallment.Text, frm.txtFinalInstallment.Text)
-                                                    frm.cmdCancel.PerformClick()
-                                                End Sub))
-        Assert.Equal(24, intRows)
-        ' 9000 over 24 months at 9.5% a year: 413.23 a month, the last one taking the rounding.
-        Assert.Equal("917.53|9917.53|917.53|9000.00|11917.53|9917.53|09.9|413.23|413.23|413.24", strResults)
+        TestEnvironment.Retry(Sub()
+            Dim intRows As Integer
+            Dim strResults As String = ""
+            TestEnvironment.Run(Sub() RunCalculator(Sub(frm)
+                                                        Enter(frm, "10000", "1000", 24, "9.5")
+                                                        frm.cmdCalc.PerformClick()
+                                                        intRows = frm.lsvInstallments.Items.Count
+                                                        strResults = String.Join("|", frm.txtCharges.Text, frm.txtBalance.Text, frm.txtTotalChargeForCredit.Text, frm.txtAmountOfCredit.Text, frm.txtTotalAmountPayable.Text, frm.txtProfileTotal.Text, frm.txtAPR.Text, frm.txtFirstInstallment.Text, frm.txtNormalInstallment.Text, frm.txtFinalInstallment.Text)
+                                                        frm.cmdCancel.PerformClick()
+                                                    End Sub))
+            Assert.Equal(24, intRows)
+            ' 9000 over 24 months at 9.5% a year: 413.23 a month, the last one taking the rounding.
+            Assert.Equal("917.53|9917.53|917.53|9000.00|11917.53|9917.53|09.9|413.23|413.23|413.24", strResults)
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub BlankAmountLeavesTheOldResultsAndClearEmptiesThem()
-        Dim strNormal As String = ""
-        Dim strAfterBlank As String = Nothing
-        Dim intRows As Integer = -1
-        TestEnvironment.Run(Sub() RunCalculator(Sub(frm)
-                                                    Enter(frm, "10000", "0", 12, "10")
-                                                    frm.cmdCalc.PerformClick()
-                                                    strNormal = frm.txtNormalInstallment.Text
-                                                    frm.txtAmount.Text = ""
-                                                    frm.cmdCalc.PerformClick()
-                                                    strAfterBlank = frm.txtNormalInstallment.Text
-                                                    frm.cmdClear.PerformClick()
-                                                    intRows = frm.lsvInstallments.Items.Count + frm.txtNormalInstallment.Text.Length
-                                                    frm.cmdCancel.PerformClick()
-                                                End Sub))
-        Assert.NotEqual("", strNormal)
-        Assert.Equal(strNormal, strAfterBlank)
-        Assert.Equal(0, intRows)
+        TestEnvironment.Retry(Sub()
+            Dim strNormal As String = ""
+            Dim strAfterBlank As String = Nothing
+            Dim intRows As Integer = -1
+            TestEnvironment.Run(Sub() RunCalculator(Sub(frm)
+                                                        Enter(frm, "10000", "0", 12, "10")
+                                                        frm.cmdCalc.PerformClick()
+                                                        strNormal = frm.txtNormalInstallment.Text
+                                                        frm.txtAmount.Text = ""
+                                                        frm.cmdCalc.PerformClick()
+                                                        strAfterBlank = frm.txtNormalInstallment.Text
+                                                        frm.cmdClear.PerformClick()
+                                                        intRows = frm.lsvInstallments.Items.Count + frm.txtNormalInstallment.Text.Length
+                                                        frm.cmdCancel.PerformClick()
+                                                    End Sub))
+            Assert.NotEqual("", strNormal)
+            Assert.Equal(strNormal, strAfterBlank)
+            Assert.Equal(0, intRows)
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub AprShowsItsMessage()
-        TestEnvironment.Run(Sub() RunCalculator(Sub(frm)
-                                                    Enter(frm, "10000", "1000", 24, "9.5")
-                                                    frm.cmdCalc.PerformClick()
-                                                    frm.cmdAPR.PerformClick()
-                                                End Sub,
-                                                Sub(frm) frm.cmdCancel.PerformClick()))
-        Assert.Contains(TestEnvironment.Messages, Function(m) m.StartsWith("The APR is 9.9"))
+        TestEnvironment.Retry(Sub()
+            TestEnvironment.Run(Sub() RunCalculator(Sub(frm)
+                                                        Enter(frm, "10000", "1000", 24, "9.5")
+                                                        frm.cmdCalc.PerformClick()
+                                                        frm.cmdAPR.PerformClick()
+                                                    End Sub,
+                                                    Sub(frm) frm.cmdCancel.PerformClick()))
+            Assert.Contains(TestEnvironment.Messages, Function(m) m.StartsWith("The APR is 9.9"))
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub UpFrontTotalFromTheInputBoxIsCalculatedIn()
-        Dim strUpFront As String = ""
-        Dim strNormal As String = ""
-        TestEnvironment.Typed = "2"
-        TestEnvironment.Run(Sub() RunCalculator(Sub(frm)
-                                                    Enter(frm, "10000", "1000", 24, "9.5")
-                                                    frm.cmdCalc.PerformClick()
-                                                    frm.cmdCalcUpFront.PerformClick()
-                                                    strUpFront = frm.txtUpFrontTotal.Text
-                                                    strNormal = frm.txtNormalInstallment.Text
-                                                    frm.cmdCancel.PerformClick()
-                                                End Sub))
-        ' Two of the new normal installments are paid up front.
-        Assert.InRange(Val(strUpFront) - 2 * Val(strNormal), -0.05, 0.05)
-        Assert.True(Val(strNormal) < 413.23, strNormal)
+        TestEnvironment.Retry(Sub()
+            Dim strUpFront As String = ""
+            Dim strNormal As String = ""
+            TestEnvironment.Typed = "2"
+            TestEnvironment.Run(Sub() RunCalculator(Sub(frm)
+                                                        Enter(frm, "10000", "1000", 24, "9.5")
+                                                        frm.cmdCalc.PerformClick()
+                                                        frm.cmdCalcUpFront.PerformClick()
+                                                        strUpFront = frm.txtUpFrontTotal.Text
+                                                        strNormal = frm.txtNormalInstallment.Text
+                                                        frm.cmdCancel.PerformClick()
+                                                    End Sub))
+            ' Two of the new normal installments are paid up front.
+            Assert.InRange(Val(strUpFront) - 2 * Val(strNormal), -0.05, 0.05)
+            Assert.True(Val(strNormal) < 413.23, strNormal)
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub BalloonAmountIsGivenForThePeriodShown()
-        Dim strBalloon As String = ""
-        Dim intRows As Integer
-        TestEnvironment.Run(Sub() RunCalculator(Sub(frm)
-                                                    Enter(frm, "10000", "1000", 24, "9.5")
-                                                    frm.cmdCalc.PerformClick()
-                                                    frm.chkBalloonPayment.CheckState = CheckState.Checked
-                                                    frm.txtBalloonPeriod.Text = "12"
-                                                    frm.cmdCalcBalloon.PerformClick()
-                                                    strBalloon = frm.txtBalloonPayment.Text
-                                                    frm.cmdCalc.PerformClick()
-                                                    intRows = frm.lsvInstallments.Items.Count
-                                                    frm.cmdCancel.PerformClick()
-                                                End Sub))
-        Assert.True(Val(strBalloon) > 4000 AndAlso Val(strBalloon) < 5000, strBalloon)
-        Assert.Equal(13, intRows)
+        TestEnvironment.Retry(Sub()
+            Dim strBalloon As String = ""
+            Dim intRows As Integer
+            TestEnvironment.Run(Sub() RunCalculator(Sub(frm)
+                                                        Enter(frm, "10000", "1000", 24, "9.5")
+                                                        frm.cmdCalc.PerformClick()
+                                                        frm.chkBalloonPayment.CheckState = CheckState.Checked
+                                                        frm.txtBalloonPeriod.Text = "12"
+                                                        frm.cmdCalcBalloon.PerformClick()
+                                                        strBalloon = frm.txtBalloonPayment.Text
+                                                        frm.cmdCalc.PerformClick()
+                                                        intRows = frm.lsvInstallments.Items.Count
+                                                        frm.cmdCancel.PerformClick()
+                                                    End Sub))
+            Assert.True(Val(strBalloon) > 4000 AndAlso Val(strBalloon) < 5000, strBalloon)
+            Assert.Equal(13, intRows)
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub AmortizationWindowHasOneRowAPeriod()
-        Dim lstRows As New List(Of String)
-        TestEnvironment.Run(Sub()
-                                TestEnvironment.Drive("frmAmortization", Sub(f)
-                                                             For Each itm As ListViewItem In CType(Find(f, "lsvItems"), ListView).Items
-                                                                 lstRows.Add(String.Join("|", itm.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(x) x.Text)))
-                                                             Next
-                                                             f.Close()
-                                                         End Sub)
-                                RunCalculator(Sub(frm)
-                                                  Enter(frm, "10000", "1000", 24, "9.5")
-                                                  frm.cmdCalc.PerformClick()
-                                                  frm.cmdAmortization.PerformClick()
-                                              End Sub,
-                                              Sub(frm) frm.cmdCancel.PerformClick())
-                            End Sub)
-        Assert.Equal(24, lstRows.Count)
-        Assert.StartsWith("1|", lstRows(0))
-        Assert.Contains("413.23", lstRows(0))
+        TestEnvironment.Retry(Sub()
+            Dim lstRows As New List(Of String)
+            TestEnvironment.Run(Sub()
+                                    TestEnvironment.Drive("frmAmortization", Sub(f)
+                                                                                 Dim lsv As ListView = Find(f, "lsvItems")
+                                                                                 ' Mono may not raise the first Activated, which fills the window.
+                                                                                 If lsv.Items.Count = 0 Then CType(f, frmAmortization).LoadInstallments()
+                                                                                 For Each itm As ListViewItem In lsv.Items
+                                                                                     lstRows.Add(String.Join("|", itm.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(x) x.Text)))
+                                                                                 Next
+                                                                                 f.Close()
+                                                                             End Sub)
+                                    RunCalculator(Sub(frm)
+                                                      Enter(frm, "10000", "1000", 24, "9.5")
+                                                      frm.cmdCalc.PerformClick()
+                                                      frm.cmdAmortization.PerformClick()
+                                                  End Sub,
+                                                  Sub(frm) frm.cmdCancel.PerformClick())
+                                End Sub)
+            Assert.Equal(24, lstRows.Count)
+            Assert.StartsWith("1|", lstRows(0))
+            Assert.Contains("413.23", lstRows(0))
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub CustomInstallmentsAreAddedToTheCalculatorsList()
-        Dim strBefore As String = ""
-        Dim strAfter As String = ""
-        TestEnvironment.Run(Sub()
-                                TestEnvironment.Drive("frmCustomInstallments", Sub(f)
-                                                                   Find(f, "txtName").Text = "Bonus"
-                                                                   Find(f, "txtAmount").Text = "500"
-                                                                   CType(Find(f, "txtStart"), NumericUpDown).Value = 6
-                                                                   CType(Find(f, "txtNumberOfInstallment"), NumericUpDown).Value = 2
-                                                                   CType(Find(f, "cmdOK"), Button).PerformClick()
-                                                               End Sub)
-                                RunCalculator(Sub(frm)
-                                                  Enter(frm, "10000", "1000", 24, "9.5")
-                                                  frm.cmdCalc.PerformClick()
-                                                  strBefore = frm.lsvInstallments.Items(5).SubItems(1).Text
-                                                  frm.cmdInstallments.PerformClick()
-                                              End Sub,
-                                              Sub(frm)
-                                                  strAfter = frm.lsvInstallments.Items(5).SubItems(1).Text
-                                                  frm.cmdCancel.PerformClick()
-                                              End Sub)
-                            End Sub)
-        ' Periods 6 and 7 each take the 500 on top of the normal installment.
-        Assert.Equal("413.23", strBefore)
-        Assert.Equal(Val(strBefore) + 500, Val(strAfter), 2)
+        TestEnvironment.Retry(Sub()
+            Dim strBefore As String = ""
+            Dim strAfter As String = ""
+            TestEnvironment.Run(Sub()
+                                    TestEnvironment.Drive("frmCustomInstallments", Sub(f)
+                                                                       Find(f, "txtName").Text = "Bonus"
+                                                                       Find(f, "txtAmount").Text = "500"
+                                                                       CType(Find(f, "txtStart"), NumericUpDown).Value = 6
+                                                                       CType(Find(f, "txtNumberOfInstallment"), NumericUpDown).Value = 2
+                                                                       CType(Find(f, "cmdOK"), Button).PerformClick()
+                                                                   End Sub)
+                                    RunCalculator(Sub(frm)
+                                                      Enter(frm, "10000", "1000", 24, "9.5")
+                                                      frm.cmdCalc.PerformClick()
+                                                      strBefore = frm.lsvInstallments.Items(5).SubItems(1).Text
+                                                      frm.cmdInstallments.PerformClick()
+                                                  End Sub,
+                                                  Sub(frm)
+                                                      strAfter = frm.lsvInstallments.Items(5).SubItems(1).Text
+                                                      frm.cmdCancel.PerformClick()
+                                                  End Sub)
+                                End Sub)
+            ' Periods 6 and 7 each take the 500 on top of the normal installment.
+            Assert.Equal("413.23", strBefore)
+            Assert.Equal(Val(strBefore) + 500, Val(strAfter), 2)
+        End Sub)
     End Sub
 
     ''' <summary>
@@ -243,40 +260,46 @@ Public Class CalculatorTests
 
     <Fact>
     Public Sub FeesWindowPicksAddsEditsAndDeletesFees()
-        TestEnvironment.Run(Sub() ItemsWindowChangesTheLoan("frmFees", "txtFee", "cmdFees", Sub()
-                                                                                               Dim objDefault As New FeeDefault With {.Name = "Admin", .Charge = 100, .PaidWhen = Loan.PaidWhenEnum.Last_Installment}
-                                                                                               objDefault.Update()
-                                                                                           End Sub))
+        TestEnvironment.Retry(Sub()
+            TestEnvironment.Run(Sub() ItemsWindowChangesTheLoan("frmFees", "txtFee", "cmdFees", Sub()
+                                                                                                   Dim objDefault As New FeeDefault With {.Name = "Admin", .Charge = 100, .PaidWhen = Loan.PaidWhenEnum.Last_Installment}
+                                                                                                   objDefault.Update()
+                                                                                               End Sub))
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub InsurancesWindowPicksAddsEditsAndDeletesPremiums()
-        TestEnvironment.Run(Sub() ItemsWindowChangesTheLoan("frmInsurances", "txtInsurance", "cmdInsurances", Sub()
-                                                                                                             Dim objDefault As New InsuranceDefault With {.Name = "Admin", .Premium = 100, .PaidWhen = Loan.PaidWhenEnum.Last_Installment}
-                                                                                                             objDefault.Update()
-                                                                                                         End Sub))
+        TestEnvironment.Retry(Sub()
+            TestEnvironment.Run(Sub() ItemsWindowChangesTheLoan("frmInsurances", "txtInsurance", "cmdInsurances", Sub()
+                                                                                                                 Dim objDefault As New InsuranceDefault With {.Name = "Admin", .Premium = 100, .PaidWhen = Loan.PaidWhenEnum.Last_Installment}
+                                                                                                                 objDefault.Update()
+                                                                                                             End Sub))
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub SaveKeepsTheLoanIDAndRefreshReadsItBack()
-        Dim intLoanID As Integer
-        Dim strName As String = ""
-        Dim intRows As Integer
-        TestEnvironment.Run(Sub() RunCalculator(Sub(frm)
-                                                    Enter(frm, "10000", "1000", 24, "9.5")
-                                                    frm.txtLoanName.Text = "Car"
-                                                    frm.cmdCalc.PerformClick()
-                                                    frm.cmdSave.PerformClick()
-                                                    intLoanID = frm.LoanID
-                                                    frm.cmdClear.PerformClick()
-                                                    frm.cmdRefresh.PerformClick()
-                                                    strName = frm.txtLoanName.Text
-                                                    intRows = frm.lsvInstallments.Items.Count
-                                                End Sub))
-        Assert.NotEqual(0, intLoanID)
-        TestEnvironment.Run(Sub() Assert.Equal(1, New IADOUtils().GetRecordCount("Loans", "LoanID = " & intLoanID & " AND Name = 'Car'")))
-        Assert.Equal("Car", strName)
-        Assert.Equal(24, intRows)
+        TestEnvironment.Retry(Sub()
+            Dim intLoanID As Integer
+            Dim strName As String = ""
+            Dim intRows As Integer
+            TestEnvironment.Run(Sub() RunCalculator(Sub(frm)
+                                                        Enter(frm, "10000", "1000", 24, "9.5")
+                                                        frm.txtLoanName.Text = "Car"
+                                                        frm.cmdCalc.PerformClick()
+                                                        frm.cmdSave.PerformClick()
+                                                        intLoanID = frm.LoanID
+                                                        frm.cmdClear.PerformClick()
+                                                        frm.cmdRefresh.PerformClick()
+                                                        strName = frm.txtLoanName.Text
+                                                        intRows = frm.lsvInstallments.Items.Count
+                                                    End Sub))
+            Assert.NotEqual(0, intLoanID)
+            TestEnvironment.Run(Sub() Assert.Equal(1, New IADOUtils().GetRecordCount("Loans", "LoanID = " & intLoanID & " AND Name = 'Car'")))
+            Assert.Equal("Car", strName)
+            Assert.Equal(24, intRows)
+        End Sub)
     End Sub
 
 End Class

@@ -97,4 +97,85 @@ Public Class DatabaseTests
                                 Assert.True(utils.TableExists("AccountActivities"))
                             End Sub)
     End Sub
+
+    <Fact>
+    Public Sub IDBServerAndIADOUtilsServeACaller()
+        TestEnvironment.Run(Sub()
+                                Dim strFile As String = TestEnvironment.NewDatabase()
+                                Dim server As New IDBServer
+                                server.CloseConnection()
+                                Assert.Equal(0, server.State)
+                                server.Initialise(strFile)
+                                server.Connect()
+                                Assert.Equal(1, server.State)
+                                Assert.Same(LoanEngineNET.Globals.gdbMain, server.ConnectionObject)
+                                Assert.NotEqual("", server.DBVersion)
+                                Dim utils As New IADOUtils
+                                Assert.True(utils.Execute("INSERT INTO FeeDefaults (Name, Charge) VALUES ('A', 10)"))
+                                Assert.Equal(2, utils.ExecuteID("INSERT INTO FeeDefaults (Name, Charge) VALUES ('B', 20)"))
+                                Dim rs As ADODB.Recordset = utils.GetRS("SELECT * FROM FeeDefaults ORDER BY DefaultID")
+                                Assert.Equal(2, rs.RecordCount)
+                                Dim rsCopy As ADODB.Recordset = utils.Clone(rs)
+                                Assert.Equal(2, rsCopy.RecordCount)
+                                rs.MoveFirst()
+                                rs.Fields("Name").Value = "Admin"
+                                rs.Update()
+                                Assert.True(utils.PutRS(rs))
+                                Assert.Equal(1, utils.GetRecordCount("FeeDefaults", "Name = 'Admin'"))
+                                Assert.Equal("A", rsCopy.Fields("Name").Value)
+                                Assert.False(utils.Execute("INSERT INTO NoSuchTable VALUES (1)"))
+                                server.Terminate()
+                                Assert.Equal("", LoanEngineNET.Globals.gstrConnectionString)
+                                Assert.Equal(0, server.State)
+                            End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' The Database dialog from the program's start in SQL Server mode (server and database name),
+    ''' then in connection-string mode: the calculator saves its loan into each.
+    ''' </summary>
+    <Fact>
+    Public Sub DatabaseDialogConnectsToSqlServerAndByConnectionString()
+        TestEnvironment.Retry(Sub()
+            Dim strFile As String = Nothing
+            Dim intSql, intAccess As Integer
+            TestEnvironment.Run(Sub()
+                                    strFile = TestEnvironment.NewDatabase()
+                                    Dim save As Action(Of Windows.Forms.Form) = Sub(f)
+                                                                                     Dim frm As Sample.frmCalculator = f
+                                                                                     frm.txtAmount.Text = "10000"
+                                                                                     frm.txtPeriods.Value = 12
+                                                                                     frm.txtInterest.Text = "9.5"
+                                                                                     frm.txtLoanName.Text = "Van"
+                                                                                     frm.cmdCalc.PerformClick()
+                                                                                     frm.cmdSave.PerformClick()
+                                                                                 End Sub
+                                    TestEnvironment.Drive("frmDatabase", Sub(f)
+                                                                             Dim dlg As Sample.frmDatabase = f
+                                                                             dlg.chkSQLServer.CheckState = Windows.Forms.CheckState.Checked
+                                                                             dlg.txtServer.Text = "DIALOGSRV"
+                                                                             dlg.txtDatabase.Text = "Loans"
+                                                                             dlg.cmdOK.PerformClick()
+                                                                         End Sub)
+                                    TestEnvironment.Drive("frmCalculator", save)
+                                    Sample.Startup.Main()
+                                    Sample.My.MyProject.Forms.frmCalculator = Nothing
+                                    intSql = LoanEngineNET.Globals.gdbMain.Execute("SELECT COUNT(*) FROM Loans WHERE Name = 'Van'").Fields(0).Value
+                                    TestEnvironment.Drive("frmDatabase", Sub(f)
+                                                                             Dim dlg As Sample.frmDatabase = f
+                                                                             dlg.chkSQLServer.CheckState = Windows.Forms.CheckState.Unchecked
+                                                                             dlg.chkConnectionString.CheckState = Windows.Forms.CheckState.Checked
+                                                                             dlg.txtConnectionString.Text = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strFile
+                                                                             dlg.cmdOK.PerformClick()
+                                                                         End Sub)
+                                    TestEnvironment.Drive("frmCalculator", save)
+                                    Sample.Startup.Main()
+                                    Sample.My.MyProject.Forms.frmCalculator = Nothing
+                                    intAccess = New IADOUtils().GetRecordCount("Loans", "Name = 'Van'")
+                                End Sub)
+            ' One loan in each: the SQL Server database is not the Access file.
+            Assert.Equal(1, intSql)
+            Assert.Equal(1, intAccess)
+        End Sub)
+    End Sub
 End Class

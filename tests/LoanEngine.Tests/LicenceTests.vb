@@ -58,28 +58,31 @@ Public Class LicenceTests
     ''' <summary>
     ''' Sets the stored first-use date 29 days back, as the library writes it, then starts again:
     ''' the dialog says the evaluation expired, Try It is disabled, and the check refuses. The
-    ''' evaluation is then removed from this machine, and a new one begins for the other tests.
+    ''' first-use date and the expired flag are then put back, so the other tests go on evaluating.
     ''' </summary>
     <Fact>
     Public Sub EvaluationIsRefusedAfterTwentyEightDays()
         StartWith("cmdTryIt")
         Dim strError As String = ""
-        TestEnvironment.Run(Sub()
-                                Dim crypto As New CryptoAPI
-                                Dim strName As String = GetType(CryptoAPI).Assembly.GetType("LoanEngineNET.ActiveXLicensing").GetField("cstRegEnFirstUseDate", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
-                                Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(cstEvaluationKey, True)
-                                    key.SetValue(crypto.Encrypt(strName, "ENCRYPTION-KEY-PLACEHOLDER"), crypto.Encrypt(CStr(Today.AddDays(-29)), "ENCRYPTION-KEY-PLACEHOLDER"))
-                                End Using
-                            End Sub)
         Try
-            strError = StartWith("cmdTryIt")
+            StoreEvaluation("cstRegEnFirstUseDate", CStr(Today.AddDays(-29)))
+            strError = StartWith("cmdTryIt,cmdCancel")
         Finally
-            TestEnvironment.Run(Sub()
-                                    Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree(cstEvaluationKey)
-                                    DeleteSetting(IO.Path.GetFileName(cstEvaluationKey))
-                                End Sub)
+            StoreEvaluation("cstRegEnFirstUseDate", CStr(Today))
+            StoreEvaluation("cstRegEnEvaluationExpired", "FALSE")
             StartWith("cmdTryIt")
         End Try
         Assert.Contains("Cannot Validate License Information", strError)
+    End Sub
+
+    ''' <summary>Writes one evaluation value as the library's Set functions write it.</summary>
+    Private Shared Sub StoreEvaluation(ByVal ConstantName As String, ByVal Value As String)
+        TestEnvironment.Run(Sub()
+                                Dim crypto As New CryptoAPI
+                                Dim strName As String = GetType(CryptoAPI).Assembly.GetType("LoanEngineNET.ActiveXLicensing").GetField(ConstantName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+                                Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(cstEvaluationKey, True)
+                                    key.SetValue(crypto.Encrypt(strName, "ENCRYPTION-KEY-PLACEHOLDER"), crypto.Encrypt(Value, "ENCRYPTION-KEY-PLACEHOLDER"))
+                                End Using
+                            End Sub)
     End Sub
 End Class
