@@ -261,4 +261,51 @@ Public Class PersistenceTests
                                 Assert.Equal(0, Count("Interests", "ProfileID = " & objProfile.ProfileID))
                             End Sub)
     End Sub
+
+    ''' <summary>Each collection's Dump writes its header and one delimited line per item.</summary>
+    <Fact>
+    Public Sub EachCollectionDumpsItsItems()
+        Dim dicLines As New Dictionary(Of String, Integer)
+        TestEnvironment.Run(Sub()
+                                TestEnvironment.NewDatabase()
+                                Dim intID As Integer = 0
+                                NewLoan().SaveLoan(intID)
+                                Dim objLoan As New Loan
+                                objLoan.LoadLoan(intID)
+                                Dim objAccount As New Account With {.Name = "Smith"}
+                                objAccount.AccountItems.Add(New AccountItem With {.LoanID = intID}, "loan")
+                                Dim intAccount As Integer = 0
+                                objAccount.SaveAccount(intAccount)
+                                Call New LoanDefault With {.Periods = 12}.Update()
+                                Call New FeeDefault With {.Name = "Admin"}.Update()
+                                Call New InsuranceDefault With {.Name = "Cover"}.Update()
+                                Dim objProfile As New InterestProfile With {.Name = "Steps"}
+                                objProfile.Update()
+                                Call New Interest With {.ProfileID = objProfile.ProfileID, .Period = 1, .InterestRate = 9.5}.Update()
+                                Dim colLoans As New Loans : colLoans.LoadAll()
+                                Dim colAccounts As New Accounts : colAccounts.LoadAll()
+                                Dim colItems As New AccountItems : colItems.LoadAccount(intAccount)
+                                Dim colLoanActivities As New LoanActivities : colLoanActivities.LoadActivities(intID)
+                                Dim colAccountActivities As New AccountActivities : colAccountActivities.LoadActivities(intAccount)
+                                Dim colStatus As New StatusCodes : colStatus.Load()
+                                Dim colLoanDefaults As New LoanDefaults : colLoanDefaults.Load()
+                                Dim colFeeDefaults As New FeeDefaults : colFeeDefaults.Load()
+                                Dim colInsuranceDefaults As New InsuranceDefaults : colInsuranceDefaults.Load()
+                                Dim colProfiles As New InterestProfiles : colProfiles.Load()
+                                Dim colInterests As New Interests : colInterests.LoadInterests(objProfile.ProfileID)
+                                For Each kv As KeyValuePair(Of String, Object) In New Dictionary(Of String, Object) From {
+                                    {"Loans", colLoans}, {"Accounts", colAccounts}, {"AccountItems", colItems}, {"LoanActivities", colLoanActivities},
+                                    {"AccountActivities", colAccountActivities}, {"StatusCodes", colStatus}, {"LoanDefaults", colLoanDefaults},
+                                    {"FeeDefaults", colFeeDefaults}, {"InsuranceDefaults", colInsuranceDefaults}, {"InterestProfiles", colProfiles},
+                                    {"Interests", colInterests}, {"Fees", objLoan.Fees}, {"Insurances", objLoan.Insurances},
+                                    {"Installments", objLoan.Installments}, {"Payments", objLoan.Payments}}
+                                    Dim strFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "loanengine-tests", Guid.NewGuid().ToString("N") & ".csv")
+                                    kv.Value.Dump(strFile)
+                                    dicLines(kv.Key) = IO.File.ReadAllLines(strFile).Length - kv.Value.Count
+                                Next
+                            End Sub)
+        For Each kv As KeyValuePair(Of String, Integer) In dicLines
+            Assert.True(kv.Value = 1, kv.Key & ": " & kv.Value)
+        Next
+    End Sub
 End Class
