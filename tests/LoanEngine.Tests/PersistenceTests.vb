@@ -9,7 +9,7 @@ Public Class PersistenceTests
         Return New IADOUtils().GetRecordCount(Table, Where)
     End Function
 
-    ''' <summary>A step-one status code, and a calculated loan with a fee, a premium, custom installments and payments.</summary>
+    ''' <summary>A step-one status code, and a calculated loan with a fee, a premium, custom installments, payments and a transaction.</summary>
     Private Shared Function NewLoan() As Loan
         If Count("StatusCodes", "") = 0 Then Call New StatusCode With {.StatusName = "Open", .StepNumber = 1}.Update()
         Dim objLoan As New Loan
@@ -31,6 +31,7 @@ Public Class PersistenceTests
         objLoan.CalculateInstallments()
         objLoan.AddFixedInstallments(500, 6, 2, , "Bonus")
         objLoan.AddFixedPayments(413.23D, 1, 2)
+        objLoan.Transactions.Add(New Transaction With {.Name = "Top-up", .Period = 3, .Amount = 500, .InterestRate = 9.5}, "top-up")
         Return objLoan
     End Function
 
@@ -45,7 +46,7 @@ Public Class PersistenceTests
                                 Dim objLoaded As New Loan
                                 Assert.True(objLoaded.LoadLoan(intID))
                                 Assert.Equal("Car|10000|1000|24|9.5", String.Join("|", objLoaded.Name, objLoaded.Amount, objLoaded.Deposit, objLoaded.Periods, objLoaded.InterestRate))
-                                Assert.Equal("1|1|2", objLoaded.Fees.Count & "|" & objLoaded.Insurances.Count & "|" & objLoaded.Payments.Count)
+                                Assert.Equal("1|1|2|1", objLoaded.Fees.Count & "|" & objLoaded.Insurances.Count & "|" & objLoaded.Payments.Count & "|" & objLoaded.Transactions.Count)
                                 Assert.Equal(28, Count("Installments", "LoanID = " & intID))
                                 ' Saving again updates the same row; a fee removed in memory goes from the table.
                                 objLoaded.Fees.Remove(objLoaded.Fees(0).ItemKey)
@@ -53,7 +54,7 @@ Public Class PersistenceTests
                                 Assert.Equal(1, Count("Loans", ""))
                                 Assert.Equal(0, Count("Fees", "LoanID = " & intID))
                                 Assert.True(objLoaded.DeleteLoan(intID))
-                                Assert.Equal("0|0|0|0", Count("Loans", "") & "|" & Count("Installments", "") & "|" & Count("Insurances", "") & "|" & Count("Payments", ""))
+                                Assert.Equal("0|0|0|0|0", Count("Loans", "") & "|" & Count("Installments", "") & "|" & Count("Insurances", "") & "|" & Count("Payments", "") & "|" & Count("Transactions", ""))
                                 ' A missing loan neither loads nor deletes.
                                 Assert.False(New Loan().LoadLoan(intID))
                                 Assert.False(objLoaded.DeleteLoan(intID))
@@ -298,7 +299,7 @@ Public Class PersistenceTests
                                     {"AccountActivities", colAccountActivities}, {"StatusCodes", colStatus}, {"LoanDefaults", colLoanDefaults},
                                     {"FeeDefaults", colFeeDefaults}, {"InsuranceDefaults", colInsuranceDefaults}, {"InterestProfiles", colProfiles},
                                     {"Interests", colInterests}, {"Fees", objLoan.Fees}, {"Insurances", objLoan.Insurances},
-                                    {"Installments", objLoan.Installments}, {"Payments", objLoan.Payments}}
+                                    {"Installments", objLoan.Installments}, {"Payments", objLoan.Payments}, {"Transactions", objLoan.Transactions}}
                                     Dim strFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "loanengine-tests", Guid.NewGuid().ToString("N") & ".csv")
                                     kv.Value.Dump(strFile)
                                     dicLines(kv.Key) = IO.File.ReadAllLines(strFile).Length - kv.Value.Count
