@@ -399,7 +399,7 @@ Module ADOMOD
     End Function
     ''' <summary>
     ''' With no type given (VariantType.Empty), returns the field's value, or Nothing for DBNull.
-    ''' With a type given, DBNull becomes a typed default: 0 for the numeric types and Date, "" for
+    ''' With a type given, DBNull becomes a typed default: 0 for the numeric types, the zero date for Date, "" for
     ''' String, and False for Boolean. Non-null strings come back trimmed. Example: a NULL column
     ''' read as VariantType.String gives "", and "  ABC  " gives "ABC".
     ''' </summary>
@@ -428,8 +428,8 @@ Module ADOMOD
                         Case VariantType.Single : GetField = 0
                         Case VariantType.Double : GetField = 0
                         Case VariantType.Decimal : GetField = 0
-                        ' A null Date comes back as the number 0, not as a Date value.
-                        Case VariantType.Date : GetField = 0
+                        ' A null Date comes back as the zero date (30 December 1899).
+                        Case VariantType.Date : GetField = Date.FromOADate(0)
                         Case VariantType.String : GetField = ""
                         Case VariantType.Boolean : GetField = False
                         ' Object and any unlisted types pass DBNull through unchanged.

@@ -62,8 +62,8 @@ Public Class PersistenceTests
     End Sub
 
     ''' <summary>
-    ''' Locks on Jet and on SQL Server (each with its own true value), released by UnLockRecord, by
-    ''' UnLockAllRecords, and by the next Connect after a lock was left behind.
+    ''' Locks on Jet and on SQL Server (each with its own true value), none on a row never locked,
+    ''' released by UnLockRecord, by UnLockAllRecords, and by the next Connect after a lock was left behind.
     ''' </summary>
     <Fact>
     Public Sub RecordLocksAreTakenAndReleased()
@@ -72,6 +72,7 @@ Public Class PersistenceTests
                                 Dim intID As Integer = 0
                                 NewLoan().SaveLoan(intID)
                                 Dim objLoan As New Loan
+                                Assert.False(objLoan.IsRecordLocked(intID))
                                 Assert.True(objLoan.LockRecord(intID))
                                 Assert.True(objLoan.IsRecordLocked(intID))
                                 Assert.True(objLoan.UnLockRecord(intID))
@@ -172,6 +173,7 @@ Public Class PersistenceTests
                                 Assert.DoesNotContain(objLoaded.AccountItems.Cast(Of AccountItem)(), Function(x) x.ItemID = 0)
                                 Dim colActivities As New AccountActivities
                                 Assert.True(colActivities.LoadActivities(intID))
+                                Assert.False(objLoaded.IsRecordLocked(intID))
                                 Assert.True(objLoaded.LockRecord(intID) AndAlso objLoaded.IsRecordLocked(intID))
                                 Assert.True(objLoaded.UnLockRecord(intID) AndAlso Not objLoaded.IsRecordLocked(intID))
                                 Assert.True(objLoaded.Recycle(intID))
