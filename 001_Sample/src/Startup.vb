@@ -1,7 +1,8 @@
 Option Explicit On
 ''' <summary>
 ''' Starts the Loan Calculator: the Database dialog first (Cancel ends the program), then the
-''' library is connected to the database the dialog saved, then the calculator is shown.
+''' library is connected to the database the dialog saved, then the calculator is shown, modeless,
+''' so the windows it opens come to the front.
 ''' </summary>
 Module Startup
 
@@ -13,7 +14,13 @@ Module Startup
         If dlgDatabase.Cancelled Then Exit Sub
 
         ConnectDatabase()
-        frmCalculator.ShowDialog()
+        AddHandler frmCalculator.VisibleChanged, AddressOf CalculatorHidden
+        Application.Run(frmCalculator)
+    End Sub
+
+    ''' <summary>The program ends when the calculator is hidden (Save, Cancel), as when it is closed.</summary>
+    Private Sub CalculatorHidden(ByVal sender As Object, ByVal e As EventArgs)
+        If Not CType(sender, Form).Visible Then Application.ExitThread()
     End Sub
 
     ''' <summary>

@@ -13,7 +13,11 @@ Public Class CalculatorTests
     ''' calculator window, as a new run of the program would.
     ''' </summary>
     Private Sub RunCalculator(ByVal ParamArray Steps() As Action(Of frmCalculator))
-        Dim strFile As String = TestEnvironment.NewDatabase()
+        RunCalculator(TestEnvironment.NewDatabase(), Steps)
+    End Sub
+
+    ''' <summary>The same on the Access database strFile, as a later start of the program.</summary>
+    Private Sub RunCalculator(ByVal strFile As String, ByVal ParamArray Steps() As Action(Of frmCalculator))
         SaveSetting("Sample", "Settings", "SQL Database", "0")
         SaveSetting("Sample", "Settings", "Use Connection String", "0")
         SaveSetting("Sample", "Settings", "Provider", IO.Path.GetDirectoryName(strFile) & IO.Path.DirectorySeparatorChar)
@@ -134,8 +138,10 @@ Public Class CalculatorTests
     Public Sub AmortizationWindowHasOneRowAPeriod()
         TestEnvironment.Retry(Sub()
             Dim lstRows As New List(Of String)
+            Dim blnInFront As Boolean
             TestEnvironment.Run(Sub()
                                     TestEnvironment.Drive("frmAmortization", Sub(f)
+                                                                                 blnInFront = Form.ActiveForm Is f
                                                                                  Dim lsv As ListView = Find(f, "lsvItems")
                                                                                  ' Mono may not raise the first Activated, which fills the window.
                                                                                  If lsv.Items.Count = 0 Then CType(f, frmAmortization).LoadInstallments()
@@ -151,6 +157,7 @@ Public Class CalculatorTests
                                                   End Sub,
                                                   Sub(frm) frm.cmdCancel.PerformClick())
                                 End Sub)
+            Assert.True(blnInFront, "in front")
             Assert.Equal(24, lstRows.Count)
             Assert.StartsWith("1|", lstRows(0))
             Assert.Contains("413.23", lstRows(0))
@@ -162,8 +169,10 @@ Public Class CalculatorTests
         TestEnvironment.Retry(Sub()
             Dim strBefore As String = ""
             Dim strAfter As String = ""
+            Dim blnInFront As Boolean
             TestEnvironment.Run(Sub()
                                     TestEnvironment.Drive("frmCustomInstallments", Sub(f)
+                                                                       blnInFront = Form.ActiveForm Is f
                                                                        Find(f, "txtName").Text = "Bonus"
                                                                        Find(f, "txtAmount").Text = "500"
                                                                        CType(Find(f, "txtStart"), NumericUpDown).Value = 6
@@ -182,6 +191,7 @@ Public Class CalculatorTests
                                                   End Sub)
                                 End Sub)
             ' Periods 6 and 7 each take the 500 on top of the normal installment.
+            Assert.True(blnInFront, "in front")
             Assert.Equal("413.23", strBefore)
             Assert.Equal(Val(strBefore) + 500, Val(strAfter), 2)
         End Sub)
@@ -284,19 +294,25 @@ Public Class CalculatorTests
             Dim intLoanID As Integer
             Dim strName As String = ""
             Dim intRows As Integer
-            TestEnvironment.Run(Sub() RunCalculator(Sub(frm)
+            Dim strFile As String = ""
+            TestEnvironment.Run(Sub() strFile = TestEnvironment.NewDatabase())
+            TestEnvironment.Run(Sub() RunCalculator(strFile, Sub(frm)
                                                         Enter(frm, "10000", "1000", 24, "9.5")
                                                         frm.txtLoanName.Text = "Car"
                                                         frm.cmdCalc.PerformClick()
                                                         frm.cmdSave.PerformClick()
                                                         intLoanID = frm.LoanID
-                                                        frm.cmdClear.PerformClick()
-                                                        frm.cmdRefresh.PerformClick()
-                                                        strName = frm.txtLoanName.Text
-                                                        intRows = frm.lsvInstallments.Items.Count
                                                     End Sub))
             Assert.NotEqual(0, intLoanID)
             TestEnvironment.Run(Sub() Assert.Equal(1, New IADOUtils().GetRecordCount("Loans", "LoanID = " & intLoanID & " AND Name = 'Car'")))
+            ' Save ends the program; a caller that hands the calculator a stored loan's ID gets it back by Refresh.
+            TestEnvironment.Run(Sub() RunCalculator(strFile, Sub(frm)
+                                                        frm.LoanID = intLoanID
+                                                        frm.cmdRefresh.PerformClick()
+                                                        strName = frm.txtLoanName.Text
+                                                        intRows = frm.lsvInstallments.Items.Count
+                                                        frm.cmdCancel.PerformClick()
+                                                    End Sub))
             Assert.Equal("Car", strName)
             Assert.Equal(24, intRows)
         End Sub)
