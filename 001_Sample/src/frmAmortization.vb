@@ -106,6 +106,10 @@ Friend Class frmAmortization
     For intPeriod = mobjLoan.FirstInstallmenetPeriod To intNumOfPeriods
       'Need this in case that user wants to Cancel process midway
       System.Windows.Forms.Application.DoEvents()
+      If Me.IsDisposed OrElse lsvItems.IsDisposed Then
+        System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+        Exit Sub
+      End If
       ' add period number to Listview
       lstItem = lsvItems.Items.Add(intPeriod)
       ' The Tag keeps the period number as text.
