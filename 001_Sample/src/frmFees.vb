@@ -167,7 +167,7 @@ Friend Class frmFees
 	End Sub
 	
     Private Sub cboItem_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cboItem.Leave
-		LoadFeeDefault()
+		If Not mblnEditing Then LoadFeeDefault()
 		SetCommandButtons()
 	End Sub
 	
@@ -508,8 +508,9 @@ LoadFeeDefaultOnError:
     End Sub
 	
     ''' <summary>
-    ''' With no paid-when choice it falls back to FirstInstallment. Val reads the leading number of
-    ''' each field, so an empty or non-numeric field gives 0.
+    ''' With no paid-when choice it falls back to FirstInstallment. The charge is read in the current
+    ''' culture, falling back to Val, and Val reads the leading number of the other fields, so an
+    ''' empty or non-numeric field gives 0.
     ''' </summary>
     Public Sub AddFee()
         On Error GoTo AddFeeOnError
@@ -523,7 +524,7 @@ LoadFeeDefaultOnError:
             End If
 
             .Name = Trim(cboItem.Text)
-            .Charge = Val(txtFee.Text)
+            .Charge = ParseCharge(txtFee.Text)
             .Period = Val(txtPeriods.Text)
             .Spread = Val(txtSpread.Text)
             .ItemKey = GetGUID()
@@ -568,8 +569,8 @@ AddFeeOnError:
     End Sub
 	
     ''' <summary>
-    ''' Changes the first selected row; the focused-item check only guards against a list with
-    ''' nothing focused.
+    ''' Changes the focused row, the one shown in the panel; the focused-item check guards against
+    ''' a list with nothing focused.
     ''' </summary>
     Public Sub EditFee()
         On Error GoTo AddFeeOnError
@@ -579,7 +580,7 @@ AddFeeOnError:
 
         Dim oitem As System.Windows.Forms.ListViewItem
         Dim objFee As New Fee
-        oitem = lsvItems.SelectedItems(0)
+        oitem = lsvItems.FocusedItem
 
         With objFee
             If cboPaidWhen.SelectedIndex = -1 Then
@@ -588,7 +589,7 @@ AddFeeOnError:
                 .PaidWhen = cboPaidWhen.SelectedIndex
             End If
             .Name = Trim(cboItem.Text)
-            .Charge = Val(txtFee.Text)
+            .Charge = ParseCharge(txtFee.Text)
             .Period = Val(txtPeriods.Text)
             .Spread = Val(txtSpread.Text)
             ' Reusing the row's key lets Amend replace the fee stored under it, and the row is
@@ -605,6 +606,12 @@ AddFeeOnError:
 
     End Sub
 	
+    Private Function ParseCharge(ByVal strText As String) As Double
+        Dim dblValue As Double
+        If Double.TryParse(strText, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.CurrentCulture, dblValue) Then Return dblValue
+        Return Val(strText)
+    End Function
+
     ''' <summary>
     ''' Applies paid-when visibility first, then the button states.
     ''' </summary>
