@@ -12,6 +12,7 @@ Partial Friend Class frmInsurances
 	''' after the form is on screen, rather than on every activation.
 	''' </summary>
 	Private mblnFormLoad As Boolean
+	Private mblnLoading As Boolean
     ''' <summary>
     ''' Tells the save button whether to amend the focused row (True) or add a new insurance
     ''' (False); set by the edit, add and delete buttons.
@@ -322,6 +323,8 @@ Partial Friend Class frmInsurances
 		If mobjLoan Is Nothing Then
             Exit Sub
         End If
+        If mblnLoading Then Exit Sub
+        mblnLoading = True
 
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 		SetListView()
@@ -343,8 +346,10 @@ Partial Friend Class frmInsurances
             SetOptions()
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             lsvItems.Visible = True
+            mblnLoading = False
             Exit Sub
 err_Renamed:
+        mblnLoading = False
         lsvItems.Visible = True
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Sub
@@ -573,7 +578,7 @@ err_Renamed:
         If lsvItems.FocusedItem Is Nothing Then Exit Sub
 
         Dim itmX As System.Windows.Forms.ListViewItem
-        itmX = lsvItems.SelectedItems.Item(0)
+        itmX = lsvItems.FocusedItem
 
         With objInsurance
             If Me.cboPaidWhen.SelectedIndex = -1 Then
