@@ -178,7 +178,7 @@ ExistsExit:
         ' assigned.
         On Error Resume Next
         TempTable.Close()
-        TempTable.dispose()
+        TempTable = Nothing
         Exit Function
 
 ExistsErr:
@@ -230,6 +230,7 @@ RefreshErr:
             ' ForceUpdate makes it find the row by ItemID instead of trusting the cursor.
             IsSynchronised = True
             SaveChanges(True)
+            Update = Not NoMatch
         End If
 
 LoanExit:
