@@ -36,6 +36,7 @@ Public Class Accounts
 		
 		intFileNumber = FreeFile
 		FileOpen(intFileNumber, FilePathName, OpenMode.Append)
+		Try
 		
 		strDump = GetDumpHeader(Delimiter)
 		PrintLine(intFileNumber, strDump)
@@ -67,7 +68,9 @@ Public Class Accounts
 			End With
 		Next ccItem 
 		
+		Finally
 		FileClose(intFileNumber)
+		End Try
 		
 	End Sub
 	
