@@ -32,7 +32,7 @@ Friend Class CryptoAPI
 
 #Region " API Method Declarations "
 
-    Private Declare Function CryptGetProvParam Lib "advapi32.dll" (ByVal hProv As Integer, ByVal dwParam As Integer, ByRef pbData As Object, ByRef pdwDataLen As Integer, ByVal dwFlags As Integer) As Integer
+    Private Declare Function CryptGetProvParam Lib "advapi32.dll" (ByVal hProv As Integer, ByVal dwParam As Integer, ByRef pbData As Byte, ByRef pdwDataLen As Integer, ByVal dwFlags As Integer) As Integer
 
 
 
@@ -92,6 +92,10 @@ Friend Class CryptoAPI
         Dim lR As Integer
 
         lR = CryptAcquireContext(lContext, KEY_CONTAINER, SERVICE_PROVIDER, PROV_RSA_FULL, CRYPT_NEWKEYSET)
+
+        If lR = 0 Then
+            lR = CryptAcquireContext(lContext, KEY_CONTAINER, SERVICE_PROVIDER, PROV_RSA_FULL, 0)
+        End If
 
         If lR = 0 Then
             ErrorHandler("Error during CryptAcquireContext for a new key container." & vbCrLf & _
@@ -210,7 +214,7 @@ Friend Class CryptoAPI
         Dim strTemp As String
 
         strTemp = ""
-        For lLoop = LBound(ByteArray) To LBound(ByteArray) + lLength
+        For lLoop = LBound(ByteArray) To LBound(ByteArray) + lLength - 1
             strTemp = strTemp & Chr(ByteArray(lLoop))
         Next lLoop
 
