@@ -25,6 +25,7 @@ Public Class EngineCollectionBase
             Add(objUpdatedMember, ItemKey)
         Else
             Remove(objUpdatedMember)
+            Add(objUpdatedMember)
         End If
         Return objUpdatedMember
     End Function
