@@ -50,7 +50,7 @@ Module FTPSupportMod
     Public Function GETDATAHEAD(ByRef Data As String, ByRef ToRetrieve As String) As String
 
         Dim GETDATAHEAD_Renamed, holder As String
-        Dim i, j, k, m As Short
+        Dim i, j, k, m As Integer
 
         On Error Resume Next
 
@@ -140,7 +140,7 @@ Module FTPSupportMod
 
     Public Function FileCheck(ByRef Path As String) As Boolean
 
-        Dim VBResult As Integer
+        Dim VBResult As Long
         Dim temp_bool As Boolean
 
         temp_bool = True
