@@ -383,9 +383,10 @@ PROC_ERR:
 		Else
 			' IsSynchronised is forced on so SaveChanges does not refuse with NotSaved, and
 			' ForceUpdate makes it locate the row by mlngFeeID instead of trusting the cursor;
-			' blnRtn is never set on this path, so updating an existing record returns False.
+			' the result is True when that row was found and written.
 			IsSynchronised = True
 			SaveChanges(True)
+			blnRtn = Not NoMatch
 		End If
 		
 PROC_EXIT: 
