@@ -376,6 +376,7 @@ ErrorHandler:
             ' never loaded.
             IsSynchronised = True
             SaveChanges(True)
+            Update = Not NoMatch
         End If
 
 ExitProc:
