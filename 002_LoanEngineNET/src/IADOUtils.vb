@@ -50,7 +50,7 @@ Public Class IADOUtils
 
 
         If objRecordset.RecordCount Then
-            clone_rset.ActiveConnection = objRecordset.ActiveConnection
+            clone_rset.ActiveConnection = Nothing
             clone_rset.Open()
             objRecordset.MoveFirst()
             Do While Not (objRecordset.EOF)
@@ -172,7 +172,7 @@ ErrorHandler:
             .ActiveConnection = adoCN
             .Open()
         End With
-        CObj(rsFinal2).dispose()
+        rsFinal2.ActiveConnection = Nothing
 
         adoCN.Close()
         CObj(adoCN).dispose()
@@ -370,10 +370,10 @@ ErrorHandler:
         SQLDate = ""
         If Not IsDate(vDate) Or IsDBNull(vDate) Then
             If IsNumeric(vDate) Then
-                vDate = CDbl(vDate)
+                vDate = DateTime.FromOADate(CDbl(vDate))
             End If
             If IsDate(vDate) Then
-                vDate = CDbl(vDate)
+                vDate = CDate(vDate)
             End If
         End If
 
@@ -506,7 +506,10 @@ ErrorHandler:
 
 ErrorHandler:
         m_sLastError = Err.Number & " - " & Err.Description
-        adoCN.Close()
+        If adoCN.State = ADODB.ObjectStateEnum.adStateOpen Then
+            adoCN.RollbackTrans()
+            adoCN.Close()
+        End If
         CObj(adoCN).dispose()
         CObj(rs).dispose()
         ExecuteID = 0
@@ -564,10 +567,12 @@ ErrorHandler:
                 rsSchema.MoveNext()
             End If
         Loop
-        CObj(adoCN).dispose()
-        CObj(rsSchema).dispose()
 
 ExitLabel:
+        rsSchema.Close()
+        adoCN.Close()
+        CObj(adoCN).dispose()
+        CObj(rsSchema).dispose()
 
     End Function
 End Class
