@@ -137,6 +137,7 @@ Public Class IDBStructures
 		UpdateProgressBar(ProgressBar, CurrentTable, TotalTables, False, Nothing, False)
 		' Leaves CurrentTable at 17; nothing after this reads it.
 		CurrentTable = CurrentTable + 1
+		BuildMDBTables = True
 		
 	End Function
 	''' <summary>
