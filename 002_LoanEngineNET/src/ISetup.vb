@@ -62,8 +62,8 @@ Public Class ISetup
     End Property
     ReadOnly Property hInstance() As Integer
         Get
-            ' The module instance handle from VB6.GetHInstance is converted to an Integer.
-            hInstance = VB6.GetHInstance().ToInt32
+            ' The low 32 bits of the module instance handle from VB6.GetHInstance are kept as an Integer.
+            hInstance = System.BitConverter.ToInt32(System.BitConverter.GetBytes(VB6.GetHInstance().ToInt64()), 0)
         End Get
     End Property
 End Class
