@@ -360,6 +360,7 @@ ErrorHandler:
 		Else
 			IsSynchronised = True
 			SaveChanges(True)
+			Update = Not NoMatch
 		End If
 
 ExitHere:
