@@ -267,6 +267,7 @@ ExitRoutine:
             ' cursor is on.
             IsSynchronised = True
             SaveChanges(True)
+            Update = Not NoMatch
         End If
         Exit Function
 ErrorHandler:
@@ -328,6 +329,7 @@ ExitRoutine:
         On Error GoTo ErrorHandler
 
         If TableTemp Is Nothing Then OpenTable("", Structures.CursorType.NonIndexed, "", Structures.CursorPosition.NoRecord)
+        If TableTemp.State = ADODB.ObjectStateEnum.adStateClosed Then OpenTable("", Structures.CursorType.NonIndexed, "", Structures.CursorPosition.NoRecord)
 
         If InsuranceId Then
         Else
