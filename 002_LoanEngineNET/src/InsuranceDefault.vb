@@ -279,6 +279,7 @@ Err_Renamed:
             ' forced save then finds the row by mlngDefaultID rather than trusting the cursor.
             IsSynchronised = True
             SaveChanges(True)
+            Update = Not NoMatch
         End If
 
 
@@ -356,6 +357,10 @@ Err_DeleteAll:
 
         'if no data has been open then open it
         If TableTemp Is Nothing Then
+            OpenTable()
+        End If
+
+        If TableTemp.State = ADODB.ObjectStateEnum.adStateClosed Then
             OpenTable()
         End If
 
