@@ -221,7 +221,7 @@ LExit:
         ' mask the outcome.
         On Error Resume Next
         Table.Close()
-        Table.dispose()
+        Table = Nothing
         Exit Function
 
 LErr:
@@ -294,6 +294,7 @@ ErrorLocation:
             ' is still written instead of raising NotSaved.
             Me.IsSynchronised = True
             Call SaveChanges(True)
+            Update = Not (NoMatch)
         End If
 
 ErrorExit:
