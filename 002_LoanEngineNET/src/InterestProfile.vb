@@ -241,6 +241,7 @@ ErrLabel:
         Else
             IsSynchronised = True
             SaveChanges(True)
+            Update = (NoMatch = False)
         End If
 
 ErrExit:
