@@ -91,8 +91,9 @@ Public Class InterestProfiles
         With objInterestProfileTemplate
             'BOF And EOF is True when there are no records
             If .BOF And .EOF Then
-                ' With no rows the routine returns here, leaving the collection empty and
-                ' skipping Declass.
+                ' With no rows the routine releases the template and returns here, leaving
+                ' the collection empty.
+                Call .Declass()
                 Exit Sub
             End If
 
