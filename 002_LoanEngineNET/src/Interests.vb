@@ -102,8 +102,9 @@ Public Class Interests
         With objInterestTemplate
             'BOF And EOF is True when there are no records
             If .BOF And .EOF Then
-                ' With no rows the routine leaves here, before Declass is called and before
+                ' With no rows the recordset is released and the routine leaves here, before
                 ' the template is released.
+                Call .Declass()
                 Exit Sub
             End If
 
@@ -162,6 +163,7 @@ ErrorHandler:
             If .BOF And .EOF Then
                 ' When no rows match, the function returns False and the collection stays
                 ' empty.
+                Call .Declass()
                 Exit Function
             End If
 
@@ -176,6 +178,7 @@ ErrorHandler:
                 'Safety net in case .MoveNext doesn't kick us out	
                 If blnLimit And (intCount >= lngLimit) Then Exit Do
             Loop
+            Call .Declass()
             ' The result is True only when at least one interest was added. With a limit, the
             ' count never goes past it.
             If intCount > 0 Then LoadInterests = True
