@@ -627,6 +627,7 @@ ERR_GetTotalPeriodAmortization:
         Dim oInstallment As New Installment
         Dim booFound As Boolean
         Dim strName As String = ""
+        Dim dtmDueDate As Date
 
         If mcolInstallments Is Nothing Or Period = 0 Then Exit Function
 
@@ -636,6 +637,7 @@ ERR_GetTotalPeriodAmortization:
                 Exit Function
             End If
             If oInstallment.Period = Period Then
+                If Not booFound Then dtmDueDate = oInstallment.DueDate
                 curTotalAmount = curTotalAmount + oInstallment.Amount
                 If oInstallment.Name <> "" Then strName = strName & oInstallment.Name & ","
                 booFound = True
@@ -648,9 +650,8 @@ ERR_GetTotalPeriodAmortization:
             With oInstallment
                 .Name = strName
                 .Amount = curTotalAmount
-                ' The due date comes from the amortization collection, so a period with
-                ' installments but no fees or insurances gets the default Date value.
-                .DueDate = GetPeriodInstallmentDate(Period)
+                ' The due date comes from the first installment found for the period.
+                .DueDate = dtmDueDate
                 .Period = Period
             End With
 
