@@ -751,7 +751,7 @@ ExitPoint:
 		On Error Resume Next
 		
 		objRecordSet.Close()
-		objRecordSet.dispose()
+		objRecordSet = Nothing
 		
 		Exit Function
 		
