@@ -363,6 +363,7 @@ ErrLabel:
             ' dirty.
             IsSynchronised = True
             SaveChanges(True)
+            Update = Not NoMatch
         End If
 ExitLabel:
         Exit Function
