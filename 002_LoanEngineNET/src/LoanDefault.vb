@@ -529,6 +529,7 @@ RefreshMembersVer:
         Else
             Me.IsSynchronised = True
             SaveChanges(True)
+            Update = Not NoMatch
         End If
 
 UpdateExit:
