@@ -10,6 +10,7 @@ Module SettingsMod
             rkSection = Registry.LocalMachine.CreateSubKey(gstrRegRootKey & "\" & gstrRegAppKey & "\" & Section, RegistryKeyPermissionCheck.ReadWriteSubTree)
         End If
         rkSection.SetValue(Name, Value)
+        rkSection.Close()
     End Sub
 
     Public Sub DeleteSystemSetting(ByRef Section As String, ByRef subkey As String)
@@ -20,9 +21,10 @@ Module SettingsMod
         Dim rkSection As RegistryKey
         Dim strSetting As String = ""
 
-        rkSection = Registry.LocalMachine.OpenSubKey(gstrRegRootKey & "\" & gstrRegAppKey & "\" & Section, True)
+        rkSection = Registry.LocalMachine.OpenSubKey(gstrRegRootKey & "\" & gstrRegAppKey & "\" & Section, False)
         If rkSection Is Nothing Then Return DefaultValue
         strSetting = CType(rkSection.GetValue(Name), String)
+        rkSection.Close()
 
         If strSetting = "" Then
             Return DefaultValue
