@@ -18,6 +18,7 @@ Friend NotInheritable Class Shell
         '  the first space after the last quote is the delimiter between path and
         '  parameters
         Dim iPosEndProg As Short
+        Dim strOrigProgram As String = Program
         If Left(Program, 1) = """" Then
             iPosEndProg = InStr(2, Program, """")
             If iPosEndProg <> 0 Then
@@ -63,9 +64,9 @@ Friend NotInheritable Class Shell
         ' the Windows directory) and the path as defined by the PATH environment
         ' variable (PathListGet function returns the PATH).  Therefore, if the passed
         ' program file cannot be found, this is the last-ditch effort. Since the
-        ' Program variable may have been altered with the above processing, the original
-        ' path and program file are passed in Program.
-        If Run < 32 Then Run(Program, ShowCmd)
+        ' Program variable may have been altered with the above processing, the retry is
+        ' made only when it was altered, and passes the altered Program.
+        If Run < 32 AndAlso Program <> strOrigProgram Then Run = Run(Program, ShowCmd)
 
     End Function
     ' ----------------------------------------------------------
@@ -130,7 +131,7 @@ Friend NotInheritable Class Shell
         ' Nothing runs when the program file does not exist, and no error is reported for that
         ' case.
         If My.Computer.FileSystem.FileExists(strProgFile) Then
-            lRes = Run(Trim(strProgFile & " " & strCmd))
+            lRes = Run(Trim("""" & strProgFile & """ " & strCmd))
         End If
 
         ' The cursor is restored before the error check, so it does not stay a wait cursor after a
