@@ -381,10 +381,11 @@ PROC_ERR:
 		If IsNew Then
 			Update = CBool(AddNew())
 		Else
-			' Forced True so SaveChanges does not refuse. Here the function's return value stays
-			' False, and success shows only through the Saved event.
+			' Forced True so SaveChanges does not refuse. The return value reports whether the
+			' row was found and saved.
 			IsSynchronised = True
 			SaveChanges(True)
+			Update = Not NoMatch
 		End If
 		
 PROC_EXIT: 
@@ -509,8 +510,8 @@ PROC_ERR:
 		
 		TableTemp.AddNew()
 		
-		' StatusID is never written here, so its value comes from the committed row. SaveMembers
-		' also raises Saved, so an insert raises both Saved and Added.
+		' StatusID is never written here, so its value comes from the committed row. An insert
+		' raises both Saved and Added.
 		SaveMembers()
 		
 		TableTemp.Update()
@@ -520,6 +521,7 @@ PROC_ERR:
 		AddNew = mlngStatusID
 		
 		IsDirty = False
+		RaiseEvent Saved()
 		RaiseEvent Added()
 		
 PROC_EXIT: 
@@ -608,10 +610,9 @@ PROC_ERR:
 			
 		End With
 		
-		' Marks the object synchronised and raises Saved before the caller's Update commits, so a
-		' failed Update still leaves these set.
+		' Marks the object synchronised before the caller's Update commits, so a failed Update
+		' still leaves it set.
 		IsSynchronised = True
-		RaiseEvent Saved()
 PROC_EXIT: 
 		Exit Sub
 		
