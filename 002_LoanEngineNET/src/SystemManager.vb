@@ -311,6 +311,7 @@ ErrorHandler:
             ' connects.
             CreateMDB = True
             'set the connection string for access through this object
+            CloseConnection()
             gdbMain = mCat.ActiveConnection
             gstrProvider = "Microsoft.Jet.OLEDB.4.0"
             ' Only the file path is stored as the connection string, while the Jet provider is
