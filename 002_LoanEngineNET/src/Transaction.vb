@@ -336,6 +336,7 @@ Err_Trap:
             ' object was never loaded or nothing is dirty, with SaveChanges locating the row by
             ' mlngTransactionID itself.
             SaveChanges(True)
+            Update = Not NoMatch
         End If
 
 
