@@ -122,13 +122,13 @@ CalcFinalInstallmentDate_Error:
     End Function
 
     ''' <summary>
-    ''' Adds the advance to the amount rather than subtracting it, e.g. amount 1000, advance 100 and
-    ''' charge for credit 200 give 1300.
+    ''' The amount of credit plus the advance and the charge for credit, e.g. amount 1000, advance
+    ''' 100 and charge for credit 200 give 900 + 100 + 200 = 1200.
     ''' </summary>
     Public Function CalcTotalAmountPayable() As Decimal
         'total amount payable by the customer under the terms of the loan agreement
 
-        CalcTotalAmountPayable = mcurAmount + mcurAdvance + CalcTotalChargeForCredit()
+        CalcTotalAmountPayable = CalcAmountOfCredit() + mcurAdvance + CalcTotalChargeForCredit()
 
     End Function
 

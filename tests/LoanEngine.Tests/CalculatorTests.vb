@@ -52,8 +52,9 @@ Public Class CalculatorTests
                                                         frm.cmdCancel.PerformClick()
                                                     End Sub))
             Assert.Equal(24, intRows)
-            ' 9000 over 24 months at 9.5% a year: 413.23 a month, the last one taking the rounding.
-            Assert.Equal("917.53|9917.53|917.53|9000.00|11917.53|9917.53|09.9|413.23|413.23|413.24", strResults)
+            ' 9000 over 24 months at 9.5% a year: 413.23 a month, the last one taking the rounding. The
+            ' total payable is the credit, the 1000 deposit and the charge for credit: 10917.53.
+            Assert.Equal("917.53|9917.53|917.53|9000.00|10917.53|9917.53|09.9|413.23|413.23|413.24", strResults)
         End Sub)
     End Sub
 
