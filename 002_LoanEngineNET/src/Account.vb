@@ -525,6 +525,7 @@ RefreshMembersErr:
             ' AccountID.
             IsSynchronised = True
             SaveChanges(True)
+            Update = Not NoMatch
         End If
 
 UpdateExit:

@@ -111,7 +111,7 @@ ErrHandler:
 
 	''' <summary>
 	''' Saves the loan by adding it when IsNew is set, or otherwise rewriting its existing row; the
-	''' result comes only from the add path, so the existing-record path returns False.
+	''' result is True when the row was added or found and rewritten.
 	''' </summary>
 	Public Function Update()
 
@@ -140,6 +140,7 @@ ErrHandler:
 			' position.
 			IsSynchronised = True
 			SaveChanges(True)
+			blnUpdated = Not NoMatch
 		End If
 
 		Update = blnUpdated

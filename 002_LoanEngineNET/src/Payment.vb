@@ -290,10 +290,11 @@ PROC_ERR:
             ' returns False.
             Update = (AddNew() <> 0)
 		Else
-			' This is set first so SaveChanges does not raise NotSaved. Only the insert path sets
-			' the return value; a save of an existing row is reported through the Saved event.
+			' This is set first so SaveChanges does not raise NotSaved; the result is True when
+			' the row was found and written.
 			Me.IsSynchronised = True
             Call SaveChanges(True)
+            Update = Not NoMatch
 		End If
 		
 PROC_EXIT: 
