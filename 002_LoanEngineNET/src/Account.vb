@@ -624,6 +624,9 @@ DeleteAllErr:
         If TableTemp Is Nothing Then
             OpenTable("", Structures.CursorType.NonIndexed, "", Structures.CursorPosition.NoRecord)
         End If
+        If TableTemp.State = ObjectStateEnum.adStateClosed Then
+            OpenTable("", Structures.CursorType.NonIndexed, "", Structures.CursorPosition.NoRecord)
+        End If
 
         'Check to see if an optional AccountID has been supplied, otherwise, assume current record
         If AccountID = 0 Then

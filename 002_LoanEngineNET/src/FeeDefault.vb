@@ -468,6 +468,9 @@ ErrorHandler:
         If TableTemp Is Nothing Then
             OpenTable("", Structures.CursorType.NonIndexed, "", Structures.CursorPosition.NoRecord)
         End If
+        If TableTemp.State = ADODB.ObjectStateEnum.adStateClosed Then
+            OpenTable("", Structures.CursorType.NonIndexed, "", Structures.CursorPosition.NoRecord)
+        End If
 
         If DefaultID = 0 Then
             DefaultID = mlngDefaultID
