@@ -404,10 +404,10 @@ ErrorHandler:
 
         If Not IsDate(vDate) Or IsDBNull(vDate) Then
             If IsNumeric(vDate) Then
-                vDate = CDbl(vDate)
+                vDate = DateTime.FromOADate(CDbl(vDate))
             End If
             If IsDate(vDate) Then
-                vDate = CDbl(vDate)
+                vDate = CDate(vDate)
             End If
         End If
 
@@ -439,10 +439,10 @@ ErrorHandler:
 
         If Not IsDate(vDate) Or IsDBNull(vDate) Then
             If IsNumeric(vDate) Then
-                vDate = CDbl(vDate)
+                vDate = DateTime.FromOADate(CDbl(vDate))
             End If
             If IsDate(vDate) Then
-                vDate = CDbl(vDate)
+                vDate = CDate(vDate)
             End If
         End If
 
