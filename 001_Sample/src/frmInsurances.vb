@@ -150,7 +150,7 @@ Partial Friend Class frmInsurances
 
     ''' <summary>
     ''' Picking a stored default copies its premium and Paid When into the entry fields; leaving the
-    ''' box does the same, covering a name typed to match a list entry.
+    ''' box does the same when adding, covering a name typed to match a list entry.
     ''' </summary>
     Private Sub cboItem_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cboItem.SelectedIndexChanged
         LoadInsuranceDefault()
@@ -158,7 +158,7 @@ Partial Friend Class frmInsurances
     End Sub
 
     Private Sub cboItem_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cboItem.Leave
-        LoadInsuranceDefault()
+        If Not mblnEditing Then LoadInsuranceDefault()
         SetCommandButtons()
     End Sub
 
@@ -222,8 +222,8 @@ Partial Friend Class frmInsurances
                 ' With no Paid When chosen and a zero premium nothing happens; with a zero premium
                 ' but a choice made, nothing is saved and edit mode stays on, yet the form is
                 ' still marked dirty.
-                If cboPaidWhen.SelectedIndex = -1 And Val(txtInsurance.Text) = 0 Then Exit Sub
-                If Val(txtInsurance.Text) <> 0 Then
+                If cboPaidWhen.SelectedIndex = -1 And ParsePremium(txtInsurance.Text) = 0 Then Exit Sub
+                If ParsePremium(txtInsurance.Text) <> 0 Then
                     If Not Editing Then
                         AddInsurance()
                     Else
@@ -528,7 +528,7 @@ err_Renamed:
 			End If
 
 			.Name = Trim(Me.cboItem.Text)
-            .Premium = CDec(Val(Me.txtInsurance.Text))
+            .Premium = CDec(ParsePremium(Me.txtInsurance.Text))
             .Period = Val(Me.txtPeriods.Text)
             .Spread = Val(Me.txtSpread.Text)
             .ItemKey = GetGUID()
@@ -567,7 +567,7 @@ err_Renamed:
     End Sub
 
     ''' <summary>
-    ''' Builds a fresh insurance from the fields and amends the loan entry under the selected row's
+    ''' Builds a fresh insurance from the fields and amends the loan entry under the focused row's
     ''' key, keeping that key so the row and the insurance stay linked. Only the row is updated, not
     ''' the whole list.
     ''' </summary>
@@ -588,7 +588,7 @@ err_Renamed:
             End If
 
             .Name = Trim(Me.cboItem.Text)
-            .Premium = CDec(Val(Me.txtInsurance.Text))
+            .Premium = CDec(ParsePremium(Me.txtInsurance.Text))
             .Period = Val(Me.txtPeriods.Text)
             .Spread = Val(Me.txtSpread.Text)
             .ItemKey = itmX.Name
@@ -602,6 +602,12 @@ err_Renamed:
         Exit Sub
 err_Renamed:
     End Sub
+
+    Private Function ParsePremium(ByVal strText As String) As Double
+        Dim dblValue As Double
+        If Double.TryParse(strText, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.CurrentCulture, dblValue) Then Return dblValue
+        Return Val(strText)
+    End Function
 
     Private Sub SetOptions()
         SetPaidWhen()
