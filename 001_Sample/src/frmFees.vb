@@ -32,6 +32,7 @@ Friend Class frmFees
     ''' Chooses what the confirm tick does: True amends the selected fee, False adds a new one.
     ''' </summary>
     Private mblnEditing As Boolean
+    Private mblnLoading As Boolean
     Private m_DecimalPlaces As Object
     Private m_DecimalSymbol As Object
 	Private m_NumPeriods As Long
@@ -236,9 +237,9 @@ Friend Class frmFees
 				' Nothing happens when there is neither a paid-when choice nor a fee; a zero fee
 				' with a choice saves nothing and leaves the panel enabled, but still sets the
 				' dirty flag.
-				If cboPaidWhen.SelectedIndex = -1 And Val(txtFee.Text) = 0 Then Exit Sub
+				If cboPaidWhen.SelectedIndex = -1 And ParseCharge(txtFee.Text) = 0 Then Exit Sub
 				
-				If Val(txtFee.Text) <> 0 Then
+				If ParseCharge(txtFee.Text) <> 0 Then
 					If Not Editing Then
 						AddFee()
 					Else
@@ -326,6 +327,8 @@ Friend Class frmFees
 
         If Not Loan Is Nothing Then mobjLoan = Loan
         If mobjLoan Is Nothing Then Exit Sub
+        If mblnLoading Then Exit Sub
+        mblnLoading = True
 
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         SetListView()
@@ -346,10 +349,12 @@ Friend Class frmFees
         SetOptions()
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         lsvItems.Visible = True
+        mblnLoading = False
         Exit Sub
 
 ' Any error only restores the list's visibility and the cursor; rows already added stay.
 errLoadData:
+        mblnLoading = False
         lsvItems.Visible = True
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         Exit Sub
