@@ -83,6 +83,7 @@ errLabel:
         ' Append mode means each call adds another header and its rows to the end of an existing
         ' file.
         Call FileOpen(intFile, FilePathName, OpenMode.Append)
+        Try
                     
         Call PrintLine(intFile, GetDumpHeader(Delimiter))
         
@@ -106,7 +107,9 @@ errLabel:
                         
         Next
         
+        Finally
         FileClose(intFile)
+        End Try
 
     End Sub
        

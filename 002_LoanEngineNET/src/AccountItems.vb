@@ -28,6 +28,7 @@ Public Class AccountItems
 		' The file is opened for Append, so calling Dump twice on the same path leaves two header
 		' lines in it, each followed by its own rows.
 		FileOpen(intFileNumber, FilePathName, OpenMode.Append)
+		Try
 		
 		' The header is built with the already-truncated delimiter, so the header and the data
 		' lines split into columns the same way.
@@ -47,7 +48,9 @@ Public Class AccountItems
 			End With
 		Next ccItem 
 		
+		Finally
 		FileClose(intFileNumber)
+		End Try
 		
 	End Sub
 	

@@ -30,6 +30,7 @@ Partial Public Class InsuranceDefaults
 
         'Open the file for appending...
         FileOpen(iFileNo, FilePathName, OpenMode.Append, OpenAccess.Default, OpenShare.Default, -1)
+        Try
 
         'Write the header line...
         strLine = GetDumpHeader(Delimiter)
@@ -55,7 +56,9 @@ Partial Public Class InsuranceDefaults
         Next objrecord
 
         'Close the file...
+        Finally
         FileClose(iFileNo)
+        End Try
     End Sub
 
     ''' <summary>
@@ -249,6 +252,7 @@ Partial Public Class Insurances
 
         'Open the file for appending...
         FileOpen(iFileNo, FilePathName, OpenMode.Append, OpenAccess.Default, OpenShare.Default, -1)
+        Try
 
         'Write the header line...
         strLine = GetDumpHeader(Delimiter)
@@ -274,7 +278,9 @@ Partial Public Class Insurances
         Next objrecord
 
         'Close the file...
+        Finally
         FileClose(iFileNo)
+        End Try
     End Sub
 
     Public Function GetDumpHeader(Optional ByRef Delimiter As String = ",") As String

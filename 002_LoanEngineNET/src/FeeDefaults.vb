@@ -18,6 +18,7 @@ Public Class FeeDefaults
 		' Append mode keeps what the file already holds, so each call adds another header line
 		' followed by its rows.
 		FileOpen(nFilNum, FilePathName, OpenMode.Append)
+		Try
 		Dim o As FeeDefault
 		Dim strLine As String
 		
@@ -42,7 +43,9 @@ Public Class FeeDefaults
 			PrintLine(nFilNum, strLine)
 		Next o
 		
+		Finally
 		FileClose(nFilNum)
+		End Try
 	End Sub
 	
 	''' <summary>

@@ -14,6 +14,7 @@ Public Class Fees
 		Delimiter = Left(Delimiter, 1)
 		nFilNum = FreeFile
 		FileOpen(nFilNum, FilePathName, OpenMode.Append)
+		Try
 		Dim o As Fee
 		Dim strLine As String
 		
@@ -38,7 +39,9 @@ Public Class Fees
 			PrintLine(nFilNum, strLine)
 		Next o
 		
+		Finally
 		FileClose(nFilNum)
+		End Try
 	End Sub
 	
 	Public Function GetDumpHeader(Optional ByRef Delimiter As String = ",") As String

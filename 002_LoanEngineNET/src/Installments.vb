@@ -40,6 +40,7 @@ Public Class Installments
 
         ' Append mode keeps any existing content and creates the file if it is absent.
         FileOpen(intFilePointer, FilePathName, OpenMode.Append)
+        Try
 
         ' The header is written on every call, so dumping twice into one file leaves a second
         ' header line between the two sets of rows.
@@ -67,7 +68,9 @@ Public Class Installments
 
         Next 'objItem
 
+        Finally
         FileClose(intFilePointer)
+        End Try
 
     End Sub
 

@@ -23,6 +23,7 @@ Public Class InterestProfiles
             ' therefore gives two header lines, each followed by its own block of records.
             FileOpen(intFileNum, FilePathName, OpenMode.Append)
         End If
+        Try
 
         strRecord = GetDumpHeader(Delimiter)
         PrintLine(intFileNum, strRecord)
@@ -40,7 +41,9 @@ Public Class InterestProfiles
             PrintLine(intFileNum, strRecord)
         Next objInterestProfile
 
+        Finally
         FileClose(intFileNum)
+        End Try
     End Sub
     '**********************************************************************
     ' GetDumpHeader

@@ -22,6 +22,7 @@ Public Class Interests
             ' its records.
             FileOpen(intFileNum, FilePathName, OpenMode.Append)
         End If
+        Try
 
         strRecord = GetDumpHeader(Delimiter)
         PrintLine(intFileNum, strRecord)
@@ -46,7 +47,9 @@ Public Class Interests
             PrintLine(intFileNum, strRecord)
         Next objInterest
 
+        Finally
         FileClose(intFileNum)
+        End Try
     End Sub
     '**********************************************************************
     ' GetDumpHeader

@@ -90,6 +90,7 @@ Resume Exit_Procedure
 		
 		' Append mode keeps any existing file content and creates the file if it does not exist.
 		FileOpen(intFile, FilePathName, OpenMode.Append)
+		Try
 		
 		strData = GetDumpHeader(Delimiter)
 		
@@ -111,7 +112,9 @@ Resume Exit_Procedure
 			PrintLine(intFile, strData)
 		Next 
 		
+		Finally
 		FileClose(intFile)
+		End Try
 	End Sub
 	
 	''' <summary>

@@ -29,6 +29,7 @@ Public Sub Dump(ByRef FilePathName As String, Optional ByRef Delimiter As String
     
     'Open the file
     FileOpen(hFile, FilePathName, OpenMode.Append)
+    Try
     
     'First write the column headers
     DumpString = GetDumpHeader(Delimiter)
@@ -64,7 +65,9 @@ Public Sub Dump(ByRef FilePathName As String, Optional ByRef Delimiter As String
     Next
     
     'Close the file
+    Finally
     FileClose(hFile)
+    End Try
     
 End Sub
 

@@ -23,6 +23,7 @@ Public Class Payments
         Delimiter = Left(Delimiter, 1)
         intFileNum = FreeFile()
         FileOpen(intFileNum, FilePathName, OpenMode.Append)
+        Try
         astrEntry = GetDumpHeader(Delimiter)
         PrintLine(intFileNum, astrEntry)
 
@@ -41,7 +42,9 @@ Public Class Payments
             PrintLine(intFileNum, astrEntry)
         Next objPayment
 
+        Finally
         FileClose(intFileNum)
+        End Try
 
 End Sub
 

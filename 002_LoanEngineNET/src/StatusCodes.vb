@@ -21,6 +21,7 @@ Public Class StatusCodes
 		' FileClose.
 		iFreeFile = FreeFile
 		FileOpen(iFreeFile, FilePathName, OpenMode.Append)
+		Try
 		
 		'Loop through the collection building the output as we go.
 		Dim pStatusCode As StatusCode
@@ -52,7 +53,9 @@ Public Class StatusCodes
 			PrintLine(iFreeFile, strOutput)
 		Next 
 		
+		Finally
 		FileClose(iFreeFile)
+		End Try
 	End Sub
 	
 	''' <summary>

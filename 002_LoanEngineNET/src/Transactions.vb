@@ -19,6 +19,7 @@ Public Class Transactions
 		' at the end.
 		intFile = FreeFile
 		FileOpen(intFile, FilePathName, OpenMode.Append)
+		Try
 		
 		Dim objTransaction As Transaction
 		Dim strLine As String
@@ -45,7 +46,9 @@ Public Class Transactions
 			PrintLine(intFile, strLine)
 		Next
 		
+		Finally
 		FileClose(intFile)
+		End Try
 	End Sub
 	
 	
