@@ -691,6 +691,7 @@ KillErr:
         ' The insert is marked clean. SaveMembers has already marked it synchronised, so a
         ' following SaveChanges can write to the same row.
         IsDirty = False
+        RaiseEvent Saved()
         RaiseEvent Added()
 
 AddNewExit:
@@ -739,7 +740,6 @@ AddNewErr:
             ' therefore blocks the write silently.
             NoMatch = EOF()
             If Not NoMatch Then
-                ' SaveMembers also raises Saved, so a successful save here raises Saved twice.
                 SaveMembers()
                 TableTemp.Update()
                 IsDirty = False
@@ -789,7 +789,6 @@ SaveChangesErr:
         End With
 
         IsSynchronised = True
-        RaiseEvent Saved()
 
 SaveMembersExit:
         Exit Sub

@@ -334,7 +334,7 @@ KillErr:
         TableTemp.AddNew()
 
         ' SaveMembers never writes ItemID, so the ItemID read back after Update is the value the
-        ' table holds for the new row. SaveMembers also raises Saved before Added fires.
+        ' table holds for the new row. Saved is raised before Added.
         SaveMembers()
 
         TableTemp.Update()
@@ -344,6 +344,7 @@ KillErr:
 
         IsDirty = False
 
+        RaiseEvent Saved()
         RaiseEvent Added()
 
 AddExit:
@@ -388,8 +389,6 @@ AddErr:
                 SaveMembers()
                 TableTemp.Update()
                 IsDirty = False
-                ' Saved is raised here and also inside SaveMembers, so one save makes listeners
-                ' receive it twice.
                 RaiseEvent Saved()
             End If
 
@@ -418,7 +417,6 @@ SaveErr:
             ADOMOD.PutField(.Fields("CustomerID"), mlngCustomerID)
         End With
         IsSynchronised = True
-        RaiseEvent Saved()
 SaveMembersExit:
         Exit Sub
 SaveMembersErr:

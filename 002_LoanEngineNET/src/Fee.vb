@@ -19,8 +19,8 @@ Public Class Fee
 	Const cstDefaultQuery As String = "SELECT * FROM Fees WHERE "
 	
     ''' <summary>
-    ''' Load raises Loaded or NotFound, RefreshMembers raises Refresh, SaveMembers and SaveChanges
-    ''' raise Saved, AddNew raises Added, and Delete and Kill raise Deleted, each only on its
+    ''' Load raises Loaded or NotFound, RefreshMembers raises Refresh, SaveChanges raises Saved,
+    ''' AddNew raises Saved and Added, and Delete and Kill raise Deleted, each only on its
     ''' success path.
     ''' </summary>
     Public Event Refresh()
@@ -561,8 +561,7 @@ PROC_ERR:
 		'- spurn our created and saved events
 		TableTemp.AddNew()
 
-        ' Fills the new row's buffer from the fields; SaveMembers also raises Saved, so an add
-        ' raises Saved before Added.
+        ' Fills the new row's buffer from the fields; an add raises Saved before Added.
         SaveMembers()
 		
 		TableTemp.Update()
@@ -575,6 +574,7 @@ PROC_ERR:
 
         IsDirty = False
 
+        RaiseEvent Saved()
         RaiseEvent Added()
 
 PROC_EXIT:
@@ -635,8 +635,6 @@ PROC_ERR:
 					
 					TableTemp.Update()
 					IsDirty = False
-					' SaveMembers has already raised Saved once, so listeners see Saved twice for
-					' each successful save.
 					RaiseEvent Saved()
 				End If
 				
@@ -685,7 +683,6 @@ PROC_ERR:
 		'- Flag our syncronisation status
 		IsSynchronised = True
 		
-		RaiseEvent Saved()
 		
 PROC_EXIT: 
 		Exit Sub

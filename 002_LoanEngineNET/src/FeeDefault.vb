@@ -526,8 +526,8 @@ ErrorHandler:
             OpenTable("", Structures.CursorType.NonIndexed, "", Structures.CursorPosition.NoRecord)
         End If
 
-        ' Starts a blank row on the shared recordset. SaveMembers then fills it, and that also
-        ' raises Saved before Added is raised below.
+        ' Starts a blank row on the shared recordset. SaveMembers then fills it, and Saved and
+        ' Added are raised below.
         TableTemp.AddNew()
 
         ' Fill the members of the recordset
@@ -549,6 +549,7 @@ ErrorHandler:
         IsDirty = False
 
         ' Tell the calling module that there has been a change in the data
+        RaiseEvent Saved()
         RaiseEvent Added()
 
 ExitProc:
@@ -603,8 +604,6 @@ ErrorHandler:
             ' If we've found the record then save the members back to that record
             ' and raise the SavedEvent
             If Not NoMatch Then
-                ' SaveMembers raises Saved itself, and Saved is raised again below, so one save
-                ' through this path fires the event twice.
                 SaveMembers()
                 TableTemp.Update()
 
@@ -654,7 +653,6 @@ ErrorHandler:
         IsSynchronised = True
 
         ' Tell the calling module that there has been a save
-        RaiseEvent Saved()
 ExitProc:
         Exit Sub
 ErrorHandler:

@@ -61,8 +61,7 @@ Partial Public Class Installment
 
 	Public Event Loaded()
 	''' <summary>
-	''' Raised by SaveMembers and again by SaveChanges, so one SaveChanges call that writes raises
-	''' it twice, and AddNew raises it once before Added.
+	''' Raised by SaveChanges once the row is written, and by AddNew once before Added.
 	''' </summary>
 	Public Event Saved()
 	Public Event Added()
@@ -495,6 +494,7 @@ ErrorHandler:
 		AddNew = mlngInstallmentId
 		IsDirty = False
 
+		RaiseEvent Saved()
 		RaiseEvent Added()
 
 ExitHere:
@@ -585,7 +585,6 @@ ErrorHandler:
 
 		IsSynchronised = True
 
-		RaiseEvent Saved()
 
 ExitHere:
 		Exit Sub

@@ -361,7 +361,7 @@ ExitRoutine:
         If TableTemp.State = ADODB.ObjectStateEnum.adStateClosed Then OpenTable("", Structures.CursorType.NonIndexed, "", Structures.CursorPosition.NoRecord)
 
         TableTemp.AddNew()
-        ' SaveMembers also raises Saved, so listeners get Saved and then Added for one insert.
+        ' Listeners get Saved and then Added for one insert.
         SaveMembers()
         TableTemp.Update()
         ' InsuranceId is never written by SaveMembers, so it is read back only after Update, from
@@ -369,6 +369,7 @@ ExitRoutine:
         mlngInsuranceID = GetField(TableTemp.Fields("InsuranceId"), ADODB.DataTypeEnum.adInteger)
         AddNew = mlngInsuranceID
         IsDirty = False
+        RaiseEvent Saved()
         RaiseEvent Added()
         Exit Function
 ErrorHandler:
@@ -398,8 +399,6 @@ ExitRoutine:
             ' If the forced search misses, nothing is written, no event is raised, and IsDirty
             ' stays as it was.
             If Not NoMatch Then
-                ' SaveMembers raises Saved and this method raises it again, so one write produces
-                ' two Saved events.
                 SaveMembers()
                 TableTemp.Update()
                 IsDirty = False
@@ -426,7 +425,6 @@ ExitRoutine:
             PutField(.Fields("Spread"), mlngSpread, ADODB.DataTypeEnum.adEmpty)
         End With
         IsSynchronised = True
-        RaiseEvent Saved()
         Exit Sub
 ErrorHandler:
         ' When gblnIgnoreSyncErrors is set, a column that fails to write is skipped and the

@@ -15,7 +15,7 @@ Public Class InsuranceDefault
 
     ''' <summary>
     ''' Refresh fires after members are read from a record. Loaded or NotFound fires after Load's
-    ''' search, Saved from SaveMembers and SaveChanges, Added after AddNew, Deleted after Delete or
+    ''' search, Saved from SaveChanges and AddNew, Added after AddNew, Deleted after Delete or
     ''' Kill, and NotSaved when SaveChanges finds the object unsynchronised.
     ''' </summary>
     Public Event Refresh()
@@ -423,8 +423,8 @@ Err_Renamed:
         AddNew = mlngDefaultID
 
         IsDirty = False
-        ' SaveMembers has already raised Saved, so subscribers see Saved and then Added for one
-        ' insert.
+        ' Subscribers see Saved and then Added for one insert.
+        RaiseEvent Saved()
         RaiseEvent Added()
 
 ExitSub:
@@ -496,7 +496,6 @@ Err_Renamed:
         ' Writing the fields counts as synchronising, even though the row is committed only by the
         ' caller's Update.
         IsSynchronised = True
-        RaiseEvent Saved()
 
 ExitSub:
         Exit Sub

@@ -21,8 +21,8 @@ Partial Public Class Interest
 
     ''' <summary>
     ''' Refresh follows every RefreshMembers copy, NotFound comes from Load on a miss, NotSaved
-    ''' comes from SaveChanges on an unsynchronised object, and Saved can fire twice in one save
-    ''' because SaveMembers raises it as well.
+    ''' comes from SaveChanges on an unsynchronised object, and Saved comes from SaveChanges and
+    ''' AddNew once the row is written.
     ''' </summary>
     Public Event Refresh()
     Public Event NotFound()
@@ -422,7 +422,7 @@ ErrorLocation:
 
         TableTemp.AddNew()
 
-        ' SaveMembers raises Saved, so one insert raises both Saved and Added.
+        ' One insert raises both Saved and Added.
         Call SaveMembers()
 
         TableTemp.Update()
@@ -433,6 +433,7 @@ ErrorLocation:
 
         AddNew = mlngInterestID
         Me.IsDirty = False
+        RaiseEvent Saved()
         RaiseEvent Added()
 
 ErrorExit:
@@ -521,7 +522,6 @@ ErrorLocation:
         End With
 
         Me.IsSynchronised = True
-        RaiseEvent Saved()
 
 ErrorExit:
         Exit Sub

@@ -26,8 +26,7 @@ Public Class InterestProfile
     Public Event NotSaved()
     Public Event Loaded()
     ''' <summary>
-    ''' Saved is raised by SaveMembers as well as by SaveChanges, so one SaveChanges call raises it
-    ''' twice, and AddNew raises it before Added.
+    ''' Saved is raised by SaveChanges once the row is written, and AddNew raises it before Added.
     ''' </summary>
     Public Event Saved()
     Public Event Added()
@@ -387,6 +386,7 @@ ErrLabel:
         IsDirty = False
 
         ' Raise events.
+        RaiseEvent Saved()
         RaiseEvent Added()
 
 ErrExit:
@@ -456,7 +456,6 @@ ErrLabel:
         'Set the synchronisation status
         IsSynchronised = True
 
-        RaiseEvent Saved()
 
 ErrExit:
         Exit Sub

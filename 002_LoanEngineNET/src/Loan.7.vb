@@ -345,6 +345,7 @@ ErrHandler:
 		' field changes again.
 		IsDirty = False   '   All Saved
 
+		RaiseEvent Saved()
 		RaiseEvent Added()
 
 Done:

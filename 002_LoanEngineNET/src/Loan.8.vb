@@ -20,7 +20,7 @@ Partial Public Class Loan
     Private Sub SaveMembers()
 
         ' If gblnIgnoreSyncErrors is set, Resume Next skips any field that fails and carries on,
-        ' so the method still sets IsSynchronised and raises Saved; otherwise the error is
+        ' so the method still sets IsSynchronised; otherwise the error is
         ' re-raised as vbObjectError + 19.
         On Error GoTo Err_Handler
 
@@ -84,10 +84,9 @@ Partial Public Class Loan
 
         rsTemp = Nothing
 
-        ' IsSynchronised is set and Saved is raised only after every field has been written, or
+        ' IsSynchronised is set only after every field has been written, or
         ' skipped under gblnIgnoreSyncErrors.
         IsSynchronised = True
-        RaiseEvent Saved()
 
 Exit_Handler:
 

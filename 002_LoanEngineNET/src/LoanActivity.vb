@@ -66,8 +66,8 @@ Public Class LoanActivity
     Public Event NotSaved()
     Public Event Loaded()
     ''' <summary>
-    ''' Saved is raised inside SaveMembers and again by SaveChanges, so one successful SaveChanges
-    ''' call raises it twice, and AddNew raises it once before Added.
+    ''' Saved is raised by SaveChanges once the row is written, and AddNew raises it once before
+    ''' Added.
     ''' </summary>
     Public Event Saved()
     Public Event Added()
@@ -515,6 +515,7 @@ ErrLabel:
         ' Marked clean because the stored row now matches the members.
         IsDirty = False 'easy created and saved
 
+        RaiseEvent Saved()
         RaiseEvent Added()
 ExitLabel:
         Exit Function
@@ -559,8 +560,6 @@ ErrLabel:
                     SaveMembers()
                     TableTemp.Update()
                     IsDirty = False
-                    ' This is the second Saved event for the same save; SaveMembers has already
-                    ' raised one.
                     RaiseEvent Saved()
                 End If
             End If
@@ -599,9 +598,6 @@ ErrLabel:
             PutField(.Fields("TimeStamp"), mdteTimeStamp, 0)
             'make sure the state of the class is back to normal
             IsSynchronised = True
-
-            ' This raises Saved before the caller has committed the row with TableTemp.Update.
-            RaiseEvent Saved()
 
         End With
 ExitLabel:

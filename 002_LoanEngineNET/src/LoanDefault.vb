@@ -648,7 +648,7 @@ KillVer:
     ''' <summary>
     ''' Inserts the members as a new row and returns its DefaultID. The ID is read after Update
     ''' while the new row is still current, so it is the value the table stored. Listeners receive
-    ''' Saved, raised inside SaveMembers, and then Added.
+    ''' Saved and then Added.
     ''' </summary>
     Public Function AddNew() As Integer
         On Error GoTo AddNewVer
@@ -665,6 +665,7 @@ KillVer:
 
         AddNew = mlngDefaultID
         IsDirty = False
+        RaiseEvent Saved()
         RaiseEvent Added()
 
 AddNewExit:
@@ -705,7 +706,6 @@ AddNewVer:
 
             If NoMatch = False Then
 
-                ' SaveMembers raises Saved itself, so a successful save raises Saved twice.
                 SaveMembers()
                 TableTemp.Update()
                 IsDirty = False
@@ -759,7 +759,6 @@ SaveChangesVer:
         End With
 
         IsSynchronised = True
-        RaiseEvent Saved()
 
 SaveMembersExit:
         Exit Sub

@@ -429,8 +429,7 @@ PROC_ERR:
 		TableTemp.AddNew()
 		
 		' SaveMembers writes every column except PaymentId, so the key read back after
-		' TableTemp.Update is the one the table assigned. SaveMembers also raises Saved, so an
-		' insert raises Saved before Added.
+		' TableTemp.Update is the one the table assigned. An insert raises Saved before Added.
 		Call SaveMembers()
 		
 		TableTemp.Update()
@@ -442,6 +441,7 @@ PROC_ERR:
 		' before this point.
 		Me.IsDirty = False
 		
+		RaiseEvent Saved()
 		RaiseEvent Added()
 		
 PROC_EXIT: 
@@ -483,8 +483,6 @@ PROC_ERR:
 					Call SaveMembers()
 					TableTemp.Update()
 					Me.IsDirty = False
-					' SaveMembers has already raised Saved, so listeners receive Saved twice for
-					' one save.
 					RaiseEvent Saved()
 				End If
 			End If
@@ -519,7 +517,6 @@ PROC_ERR:
 		
         Me.IsSynchronised = True
 		
-		RaiseEvent Saved()
 		
 PROC_EXIT: 
 		Exit Sub

@@ -480,6 +480,7 @@ Err_Trap:
         ' IsSynchronised was already set True by SaveMembers, so a later SaveChanges can edit this
         ' new row.
         IsDirty = False
+        RaiseEvent Saved()
         RaiseEvent Added()
 
 Exit_Here:
@@ -560,10 +561,8 @@ Err_Trap:
             PutField(.Fields("DateStamp"), mdteDateStamp, 0)
         End With
 
-        ' Runs before the caller's TableTemp.Update, so Saved is raised here before the row has
-        ' actually been written.
+        ' Runs before the caller's TableTemp.Update.
         IsSynchronised = True       'Member variables are in sync with table
-        RaiseEvent Saved()
 
 
 Exit_Here:
