@@ -212,6 +212,10 @@ Public Class PersistenceTests
                                 colInsurances.Load()
                                 Assert.Equal("Admin 100", colFees(0).Name & " " & colFees(0).Charge)
                                 Assert.Equal("Cover 50", colInsurances(0).Name & " " & colInsurances(0).Premium)
+                                ' Rewriting a stored row answers True, and amending a member with no key keeps it.
+                                Assert.True(colFees(0).Update())
+                                colFees.Amend(colFees(0))
+                                Assert.Equal(1, colFees.Count)
 
                                 Call New StatusCode With {.StatusName = "Paid", .StepNumber = 2}.Update()
                                 Call New StatusCode With {.StatusName = "Open", .StepNumber = 1}.Update()
