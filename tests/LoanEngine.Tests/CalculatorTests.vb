@@ -227,6 +227,9 @@ Public Class CalculatorTests
                           lsv.FocusedItem = lsv.Items(0)
                           CType(Find(f, "cmdEdit"), Button).PerformClick()
                           CType(Find(f, AmountBox), NumericUpDown).Value = 150
+                          ' Tabbing through the default's name while editing keeps the new amount.
+                          Find(f, "cboItem").Focus()
+                          Find(f, AmountBox).Focus()
                           CType(Find(f, "_cmdTick_1"), Button).PerformClick()
                           strCharge = lsv.Items(0).SubItems(1).Text
                           CType(Find(f, "cmdClose"), Button).PerformClick()
