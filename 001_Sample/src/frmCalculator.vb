@@ -84,25 +84,25 @@ Friend Class frmCalculator
         TheLoan.Calculate()
         txtLoanName.Text = TheLoan.Name
         txtPeriods.Value = TheLoan.Periods
-        txtAmount.Text = TheLoan.FormatCurrencyOutput(CDec(CStr(TheLoan.Amount)), True)
-        txtDeposit.Text = TheLoan.FormatCurrencyOutput(CDec(CStr(TheLoan.Deposit)), True)
-        txtUpFrontTotal.Text = TheLoan.FormatCurrencyOutput(CDec(CStr(TheLoan.UpFrontTotal)), True)
+        txtAmount.Text = TheLoan.FormatCurrencyOutput(CDec(TheLoan.Amount), True)
+        txtDeposit.Text = TheLoan.FormatCurrencyOutput(CDec(TheLoan.Deposit), True)
+        txtUpFrontTotal.Text = TheLoan.FormatCurrencyOutput(CDec(TheLoan.UpFrontTotal), True)
         chkInterestOnly.CheckState = IIf(TheLoan.InterestOnly = True, CheckState.Checked, CheckState.Unchecked)
         txtInterest.Text = TheLoan.InterestRate
         chkBalloonPayment.CheckState = IIf(TheLoan.Balloon = True, CheckState.Checked, CheckState.Unchecked)
-        txtBalloonPayment.Text = TheLoan.FormatCurrencyOutput(CDec(CStr(TheLoan.BalloonAmount)), True)
+        txtBalloonPayment.Text = TheLoan.FormatCurrencyOutput(CDec(TheLoan.BalloonAmount), True)
         txtBalloonPeriod.Text = TheLoan.BalloonPeriod
-        txtCharges.Text = TheLoan.FormatCurrencyOutput(CDec(CStr(TheLoan.InterestCharges)), True)
-        txtBalance.Text = TheLoan.FormatCurrencyOutput(CDec(CStr(TheLoan.BalancePayable)), True)
-        txtTotalChargeForCredit.Text = TheLoan.FormatCurrencyOutput(CDec(CStr(TheLoan.TotalChargeForCredit)), True)
-        txtAmountOfCredit.Text = TheLoan.FormatCurrencyOutput(CDec(CStr(TheLoan.AmountOfCredit)), True)
-        txtTotalAmountPayable.Text = TheLoan.FormatCurrencyOutput(CDec(CStr(TheLoan.TotalAmountPayable)), True)
-        txtProfileTotal.Text = TheLoan.FormatCurrencyOutput(CDec(CStr(TheLoan.CalcTotalInstallments(Nothing))), True)
+        txtCharges.Text = TheLoan.FormatCurrencyOutput(CDec(TheLoan.InterestCharges), True)
+        txtBalance.Text = TheLoan.FormatCurrencyOutput(CDec(TheLoan.BalancePayable), True)
+        txtTotalChargeForCredit.Text = TheLoan.FormatCurrencyOutput(CDec(TheLoan.TotalChargeForCredit), True)
+        txtAmountOfCredit.Text = TheLoan.FormatCurrencyOutput(CDec(TheLoan.AmountOfCredit), True)
+        txtTotalAmountPayable.Text = TheLoan.FormatCurrencyOutput(CDec(TheLoan.TotalAmountPayable), True)
+        txtProfileTotal.Text = TheLoan.FormatCurrencyOutput(CDec(TheLoan.CalcTotalInstallments(Nothing)), True)
         ' "00.0" pads to two whole digits and one decimal, e.g. 7.456 shows as "07.5".
         txtAPR.Text = VB6.Format(TheLoan.CalcAPR(), "00.0")
-        txtFirstInstallment.Text = TheLoan.FormatCurrencyOutput(CDec(CStr(TheLoan.FirstInstallment)), True)
-        txtFinalInstallment.Text = TheLoan.FormatCurrencyOutput(CDec(CStr(TheLoan.FinalInstallment)), True)
-        txtNormalInstallment.Text = TheLoan.FormatCurrencyOutput(CDec(CStr(TheLoan.NormalInstallment)), True)
+        txtFirstInstallment.Text = TheLoan.FormatCurrencyOutput(CDec(TheLoan.FirstInstallment), True)
+        txtFinalInstallment.Text = TheLoan.FormatCurrencyOutput(CDec(TheLoan.FinalInstallment), True)
+        txtNormalInstallment.Text = TheLoan.FormatCurrencyOutput(CDec(TheLoan.NormalInstallment), True)
 
     End Sub
     ''' <summary>
@@ -125,9 +125,9 @@ Friend Class frmCalculator
             lst = lsvInstallments.Items.Add(item.Period)
             lst.Tag = CStr(item.Period)
             If lst.SubItems.Count > 1 Then
-                lst.SubItems(1).Text = TheLoan.FormatCurrencyOutput(CDec(CStr(item.Amount)), False)
+                lst.SubItems(1).Text = TheLoan.FormatCurrencyOutput(CDec(item.Amount), False)
             Else
-                lst.SubItems.Insert(1, New ListViewItem.ListViewSubItem(Nothing, TheLoan.FormatCurrencyOutput(CDec(CStr(item.Amount)), False)))
+                lst.SubItems.Insert(1, New ListViewItem.ListViewSubItem(Nothing, TheLoan.FormatCurrencyOutput(CDec(item.Amount), False)))
             End If
             If lst.SubItems.Count > 2 Then
                 lst.SubItems(2).Text = VB6.Format(item.DueDate, "Short Date")
