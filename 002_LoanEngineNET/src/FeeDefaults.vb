@@ -69,19 +69,19 @@ Public Class FeeDefaults
 	''' </summary>
 	Public Sub Load(Optional ByRef strSQL As String = "", Optional ByRef lngLimit As Integer = 0)
 		Dim o As FeeDefault
-		Dim we As FeeDefault
+		Dim objFeeDefaultTemplate As FeeDefault
 		Dim bLimitUsed As Boolean
 		Dim i As Integer
 		On Error GoTo Load_Error
 		
-		we = New FeeDefault
+		objFeeDefaultTemplate = New FeeDefault
 		' The list is cleared before the query runs, so a failed or empty load leaves it empty.
 		Me.Clear()
 		
 		If strSQL <> "" Then
-			we.SQL = strSQL
+			objFeeDefaultTemplate.SQL = strSQL
 		Else
-			we.OpenTable()
+			objFeeDefaultTemplate.OpenTable()
 		End If
 		
 		
@@ -89,18 +89,18 @@ Public Class FeeDefaults
 		
 		i = 0
 		
-		With we
+		With objFeeDefaultTemplate
 			If .BOF And .EOF Then
 				GoTo NoRecords
 			End If
 			
-			' Each pass adds a new item made from the cursor object we by CopyObject. It gets a
+			' Each pass adds a new item made from the template's current row by CopyObject. It gets a
 			' fresh GUID key, so keys change on every load.
 			.MoveFirst()
 			
 			Do While Not .EOF
 				o = New FeeDefault
-				o = CType(we.CopyObject, FeeDefault)
+				o = CType(objFeeDefaultTemplate.CopyObject, FeeDefault)
 				o.ItemKey = GetGUID
 				Me.Add(o, o.ItemKey)
 				
@@ -129,23 +129,23 @@ Load_Error:
 
     Public Sub LoadDefaults(Optional ByRef lngLimit As Integer = 0)
         Dim o As FeeDefault
-        Dim we As FeeDefault
+        Dim objFeeDefaultTemplate As FeeDefault
         Dim bLimitUsed As Boolean
         Dim i As Integer
         On Error GoTo LoadDefaults_Error
 
-        we = New FeeDefault
+        objFeeDefaultTemplate = New FeeDefault
         Me.Clear()
 
         ' Because of the descending order, a limit keeps the highest IDs. For example, lngLimit 2
         ' over IDs 1 to 5 loads 5 and then 4.
-        we.SQL = "SELECT * FROM FeeDefaults ORDER BY DefaultID DESC;"
+        objFeeDefaultTemplate.SQL = "SELECT * FROM FeeDefaults ORDER BY DefaultID DESC;"
 
         If lngLimit <> 0 Then bLimitUsed = True
 
         i = 0
 
-        With we
+        With objFeeDefaultTemplate
             If .BOF And .EOF Then
                 GoTo NoRecords
             End If
@@ -154,7 +154,7 @@ Load_Error:
 
             Do While Not .EOF
                 o = New FeeDefault
-                o = CType(we.CopyObject, FeeDefault)
+                o = CType(objFeeDefaultTemplate.CopyObject, FeeDefault)
                 o.ItemKey = GetGUID()
                 Me.Add(o, o.ItemKey)
 
@@ -177,17 +177,17 @@ LoadDefaults_Error:
 
 	Public Sub Save()
 		Dim o As FeeDefault
-		Dim foo As FeeDefault
+		Dim objFeeDefault As FeeDefault
 		On Error GoTo Save_Error
 		
 		o = New FeeDefault
 		
 		' Update is called on a CopyObject result rather than on the list item. If one item fails,
 		' the loop stops, and the items before it have already been updated.
-		For Each foo In Me.List
-			o = CType(foo.CopyObject, FeeDefault)
+		For Each objFeeDefault In Me.List
+			o = CType(objFeeDefault.CopyObject, FeeDefault)
 			o.Update()
-		Next foo
+		Next objFeeDefault
 		
 Donee: 
 		Exit Sub

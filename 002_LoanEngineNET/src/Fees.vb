@@ -64,18 +64,18 @@ Public Class Fees
 	''' </summary>
 	Public Sub Load(Optional ByRef strSQL As String = "", Optional ByRef lngLimit As Integer = 0)
 		Dim o As Fee
-		Dim we As Fee
+		Dim objFeeTemplate As Fee
 		Dim bLimitUsed As Boolean
 		Dim i As Integer
 		On Error GoTo Load_Error
 		
-		we = New Fee
+		objFeeTemplate = New Fee
 		Me.Clear()
 		
 		If strSQL <> "" Then
-			we.SQL = strSQL
+			objFeeTemplate.SQL = strSQL
 		Else
-			we.OpenTable()
+			objFeeTemplate.OpenTable()
 		End If
 		
 		
@@ -83,7 +83,7 @@ Public Class Fees
 		
 		i = 0
 		
-		With we
+		With objFeeTemplate
 			If .BOF And .EOF Then
 				GoTo NoRecords
 			End If
@@ -92,7 +92,7 @@ Public Class Fees
 			
 			Do While Not .EOF
 				o = New Fee
-				o = CType(we.CopyObject, Fee)
+				o = CType(objFeeTemplate.CopyObject, Fee)
 				o.ItemKey = GetGUID
 				Me.Add(o, o.ItemKey)
 				
@@ -120,22 +120,22 @@ Load_Error:
 	''' </summary>
 	Public Function LoadFees(ByRef LoanID As Integer, Optional ByRef lngLimit As Integer = 0) As Boolean
 		Dim o As Fee
-		Dim we As Fee
+		Dim objFeeTemplate As Fee
 		Dim bLimitUsed As Boolean
 		Dim i As Integer
 		On Error GoTo Load_Error
 		
-		we = New Fee
+		objFeeTemplate = New Fee
 		Me.Clear()
 		
 		' LoanID is an Integer put into the SQL text through CStr.
-		we.SQL = "SELECT * FROM Fees WHERE LoanID = " & CStr(LoanID)
+		objFeeTemplate.SQL = "SELECT * FROM Fees WHERE LoanID = " & CStr(LoanID)
 		
 		If lngLimit <> 0 Then bLimitUsed = True
 		
 		i = 0
 		
-		With we
+		With objFeeTemplate
 			If .BOF And .EOF Then
 				GoTo NoRecords
 			End If
@@ -144,7 +144,7 @@ Load_Error:
 			
 			Do While Not .EOF
 				o = New Fee
-				o = CType(we.CopyObject, Fee)
+				o = CType(objFeeTemplate.CopyObject, Fee)
 				o.ItemKey = GetGUID
 				Me.Add(o, o.ItemKey)
 				
@@ -178,16 +178,16 @@ Load_Error:
 	''' </summary>
 	Public Sub Save(Optional ByRef LoanID As Integer = 0)
 		Dim o As Fee
-		Dim foo As Fee
+		Dim objFee As Fee
 		On Error GoTo Save_Error
 		
 		o = New Fee
 		
-		For Each foo In Me.List
-			If LoanID <> 0 Then foo.LoanID = LoanID
-			o = CType(foo.CopyObject, Fee)
+		For Each objFee In Me.List
+			If LoanID <> 0 Then objFee.LoanID = LoanID
+			o = CType(objFee.CopyObject, Fee)
 			o.Update()
-		Next foo
+		Next objFee
 		
 Donee: 
 		Exit Sub

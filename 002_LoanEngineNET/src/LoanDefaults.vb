@@ -13,7 +13,7 @@ Partial Public Class LoanDefaults
 '             collection.
 '*****************************************************************************
 Public Sub Dump(ByRef FilePathName As String, Optional ByRef Delimiter As String = ",")
-    Dim efJ As LoanDefault
+    Dim objLoanDefault As LoanDefault
     Dim DumpString As String
     Dim hFile As Short
     
@@ -36,31 +36,31 @@ Public Sub Dump(ByRef FilePathName As String, Optional ByRef Delimiter As String
     PrintLine(hFile, DumpString)
     
     'Then write each line of the columns
-    For Each efJ In List
+    For Each objLoanDefault In List
         DumpString = ""
-        DumpString = efJ.DefaultID
-        DumpString = DumpString & Delimiter & efJ.Name
-        DumpString = DumpString & Delimiter & efJ.Collection
-        DumpString = DumpString & Delimiter & efJ.Periods
-        DumpString = DumpString & Delimiter & efJ.Amount
-        DumpString = DumpString & Delimiter & efJ.InterestOnly
-        DumpString = DumpString & Delimiter & efJ.InterestRate
-        DumpString = DumpString & Delimiter & efJ.InterestMethod
-        DumpString = DumpString & Delimiter & efJ.InterestFrom
-        DumpString = DumpString & Delimiter & efJ.InterestProfileID
-        DumpString = DumpString & Delimiter & efJ.FinalInstallmentInterestMode
-        DumpString = DumpString & Delimiter & efJ.FinalInstallmentInterestRate
-        DumpString = DumpString & Delimiter & efJ.InstallmentRounding
-        DumpString = DumpString & Delimiter & efJ.InstallmentDue
-        DumpString = DumpString & Delimiter & efJ.APRRounding
-        DumpString = DumpString & Delimiter & efJ.YearType
-        DumpString = DumpString & Delimiter & efJ.ShowCurrencySymbol
-        DumpString = DumpString & Delimiter & efJ.CurrencySymbol
-        DumpString = DumpString & Delimiter & efJ.DecimalPlaces
-        DumpString = DumpString & Delimiter & efJ.DecimalSymbol
-        DumpString = DumpString & Delimiter & efJ.ZeroListSpecifier
-        DumpString = DumpString & Delimiter & efJ.FirstDefault
-        DumpString = DumpString & Delimiter & efJ.DateStamp
+        DumpString = objLoanDefault.DefaultID
+        DumpString = DumpString & Delimiter & objLoanDefault.Name
+        DumpString = DumpString & Delimiter & objLoanDefault.Collection
+        DumpString = DumpString & Delimiter & objLoanDefault.Periods
+        DumpString = DumpString & Delimiter & objLoanDefault.Amount
+        DumpString = DumpString & Delimiter & objLoanDefault.InterestOnly
+        DumpString = DumpString & Delimiter & objLoanDefault.InterestRate
+        DumpString = DumpString & Delimiter & objLoanDefault.InterestMethod
+        DumpString = DumpString & Delimiter & objLoanDefault.InterestFrom
+        DumpString = DumpString & Delimiter & objLoanDefault.InterestProfileID
+        DumpString = DumpString & Delimiter & objLoanDefault.FinalInstallmentInterestMode
+        DumpString = DumpString & Delimiter & objLoanDefault.FinalInstallmentInterestRate
+        DumpString = DumpString & Delimiter & objLoanDefault.InstallmentRounding
+        DumpString = DumpString & Delimiter & objLoanDefault.InstallmentDue
+        DumpString = DumpString & Delimiter & objLoanDefault.APRRounding
+        DumpString = DumpString & Delimiter & objLoanDefault.YearType
+        DumpString = DumpString & Delimiter & objLoanDefault.ShowCurrencySymbol
+        DumpString = DumpString & Delimiter & objLoanDefault.CurrencySymbol
+        DumpString = DumpString & Delimiter & objLoanDefault.DecimalPlaces
+        DumpString = DumpString & Delimiter & objLoanDefault.DecimalSymbol
+        DumpString = DumpString & Delimiter & objLoanDefault.ZeroListSpecifier
+        DumpString = DumpString & Delimiter & objLoanDefault.FirstDefault
+        DumpString = DumpString & Delimiter & objLoanDefault.DateStamp
         PrintLine(hFile, DumpString)
     Next
     
@@ -299,7 +299,7 @@ End Function
 '             collection to the default store
 '*****************************************************************************
 Public Sub Save(Optional ByRef DefaultID As Integer = 0)
-    Dim efJ As LoanDefault
+    Dim objLoanDefault As LoanDefault
     Dim f As LoanDefault
     
     On Error GoTo ErrHandler
@@ -308,9 +308,9 @@ Public Sub Save(Optional ByRef DefaultID As Integer = 0)
     f = New LoanDefault
     
     'Loop over collection members
-    For Each efJ In Me.List
+    For Each objLoanDefault In Me.List
         
-        f = CType(efJ.CopyObject, LoanDefault)
+        f = CType(objLoanDefault.CopyObject, LoanDefault)
         f.Update()
         
     Next

@@ -10,7 +10,7 @@ Public BranchID As Integer
 '             collection.
 '*****************************************************************************
 Public Sub Dump(ByRef FilePathName As String, Optional ByRef Delimiter As String = ",")
-    Dim efJ As Loan
+    Dim objLoan As Loan
     Dim DumpString As String
     Dim hFile As Short
    
@@ -33,67 +33,67 @@ Public Sub Dump(ByRef FilePathName As String, Optional ByRef Delimiter As String
     PrintLine(hFile, DumpString)
    
     'Then write each line of the columns
-    For Each efJ In List
+    For Each objLoan In List
         DumpString = ""
-        DumpString = efJ.LoanID
-        DumpString = DumpString & Delimiter & efJ.BranchID
-        DumpString = DumpString & Delimiter & efJ.CustomerID
-        DumpString = DumpString & Delimiter & efJ.StatusID
-        DumpString = DumpString & Delimiter & efJ.Name
-        DumpString = DumpString & Delimiter & efJ.Reference
-        DumpString = DumpString & Delimiter & efJ.LoanDate
-        DumpString = DumpString & Delimiter & efJ.Collection
-        DumpString = DumpString & Delimiter & efJ.Periods
-        DumpString = DumpString & Delimiter & efJ.Amount
-        DumpString = DumpString & Delimiter & efJ.Deposit
-        DumpString = DumpString & Delimiter & efJ.Advance
-        DumpString = DumpString & Delimiter & efJ.Residual
-        DumpString = DumpString & Delimiter & efJ.UpFrontInstallments
-        DumpString = DumpString & Delimiter & efJ.UpFrontTotal
-        DumpString = DumpString & Delimiter & efJ.Balloon
-        DumpString = DumpString & Delimiter & efJ.BalloonAmount
-        DumpString = DumpString & Delimiter & efJ.BalloonPeriod
-        DumpString = DumpString & Delimiter & efJ.InterestOnly
-        DumpString = DumpString & Delimiter & efJ.InterestFrom
-        DumpString = DumpString & Delimiter & efJ.InterestMethod
-        DumpString = DumpString & Delimiter & efJ.InterestProfileID
-        DumpString = DumpString & Delimiter & efJ.InterestRate
-        DumpString = DumpString & Delimiter & efJ.AmortizationInterest
-        DumpString = DumpString & Delimiter & efJ.InterestCharges
-        DumpString = DumpString & Delimiter & efJ.FirstInstallment
-        DumpString = DumpString & Delimiter & efJ.FirstInstallmentDate
-        DumpString = DumpString & Delimiter & efJ.NormalInstallment
-        DumpString = DumpString & Delimiter & efJ.FinalInstallment
-        DumpString = DumpString & Delimiter & efJ.FinalInstallmentDate
-        DumpString = DumpString & Delimiter & efJ.FinalInstallmentInterestRate
-        DumpString = DumpString & Delimiter & efJ.FinalInstallmentInterestMode
-        DumpString = DumpString & Delimiter & efJ.AmountOfCredit
-        DumpString = DumpString & Delimiter & efJ.BalancePayable
-        DumpString = DumpString & Delimiter & efJ.TotalAmountPayable
-        DumpString = DumpString & Delimiter & efJ.TotalChargeForCredit
-        DumpString = DumpString & Delimiter & efJ.TotalFees
-        DumpString = DumpString & Delimiter & efJ.TotalInstallments
-        DumpString = DumpString & Delimiter & efJ.TotalInsurances
-        DumpString = DumpString & Delimiter & efJ.APR
-        DumpString = DumpString & Delimiter & efJ.InstallmentRounding
-        DumpString = DumpString & Delimiter & efJ.InstallmentDue
-        DumpString = DumpString & Delimiter & efJ.APRRounding
-        DumpString = DumpString & Delimiter & efJ.YearType
-        DumpString = DumpString & Delimiter & efJ.ShowCurrencySymbol
-        DumpString = DumpString & Delimiter & efJ.CurrencySymbol
-        DumpString = DumpString & Delimiter & efJ.DecimalPlaces
-        DumpString = DumpString & Delimiter & efJ.DecimalSymbol
-        DumpString = DumpString & Delimiter & efJ.ZeroListSpecifier
-        DumpString = DumpString & Delimiter & efJ.Completed
-        DumpString = DumpString & Delimiter & efJ.LateDate
-        DumpString = DumpString & Delimiter & efJ.Creator
-        DumpString = DumpString & Delimiter & efJ.Amendor
-        DumpString = DumpString & Delimiter & efJ.CreateDate
-        DumpString = DumpString & Delimiter & efJ.AmendDate
-        DumpString = DumpString & Delimiter & efJ.Recycled
-        DumpString = DumpString & Delimiter & efJ.RecycledBy
-        DumpString = DumpString & Delimiter & efJ.RecycledDate
-        DumpString = DumpString & Delimiter & efJ.Notes
+        DumpString = objLoan.LoanID
+        DumpString = DumpString & Delimiter & objLoan.BranchID
+        DumpString = DumpString & Delimiter & objLoan.CustomerID
+        DumpString = DumpString & Delimiter & objLoan.StatusID
+        DumpString = DumpString & Delimiter & objLoan.Name
+        DumpString = DumpString & Delimiter & objLoan.Reference
+        DumpString = DumpString & Delimiter & objLoan.LoanDate
+        DumpString = DumpString & Delimiter & objLoan.Collection
+        DumpString = DumpString & Delimiter & objLoan.Periods
+        DumpString = DumpString & Delimiter & objLoan.Amount
+        DumpString = DumpString & Delimiter & objLoan.Deposit
+        DumpString = DumpString & Delimiter & objLoan.Advance
+        DumpString = DumpString & Delimiter & objLoan.Residual
+        DumpString = DumpString & Delimiter & objLoan.UpFrontInstallments
+        DumpString = DumpString & Delimiter & objLoan.UpFrontTotal
+        DumpString = DumpString & Delimiter & objLoan.Balloon
+        DumpString = DumpString & Delimiter & objLoan.BalloonAmount
+        DumpString = DumpString & Delimiter & objLoan.BalloonPeriod
+        DumpString = DumpString & Delimiter & objLoan.InterestOnly
+        DumpString = DumpString & Delimiter & objLoan.InterestFrom
+        DumpString = DumpString & Delimiter & objLoan.InterestMethod
+        DumpString = DumpString & Delimiter & objLoan.InterestProfileID
+        DumpString = DumpString & Delimiter & objLoan.InterestRate
+        DumpString = DumpString & Delimiter & objLoan.AmortizationInterest
+        DumpString = DumpString & Delimiter & objLoan.InterestCharges
+        DumpString = DumpString & Delimiter & objLoan.FirstInstallment
+        DumpString = DumpString & Delimiter & objLoan.FirstInstallmentDate
+        DumpString = DumpString & Delimiter & objLoan.NormalInstallment
+        DumpString = DumpString & Delimiter & objLoan.FinalInstallment
+        DumpString = DumpString & Delimiter & objLoan.FinalInstallmentDate
+        DumpString = DumpString & Delimiter & objLoan.FinalInstallmentInterestRate
+        DumpString = DumpString & Delimiter & objLoan.FinalInstallmentInterestMode
+        DumpString = DumpString & Delimiter & objLoan.AmountOfCredit
+        DumpString = DumpString & Delimiter & objLoan.BalancePayable
+        DumpString = DumpString & Delimiter & objLoan.TotalAmountPayable
+        DumpString = DumpString & Delimiter & objLoan.TotalChargeForCredit
+        DumpString = DumpString & Delimiter & objLoan.TotalFees
+        DumpString = DumpString & Delimiter & objLoan.TotalInstallments
+        DumpString = DumpString & Delimiter & objLoan.TotalInsurances
+        DumpString = DumpString & Delimiter & objLoan.APR
+        DumpString = DumpString & Delimiter & objLoan.InstallmentRounding
+        DumpString = DumpString & Delimiter & objLoan.InstallmentDue
+        DumpString = DumpString & Delimiter & objLoan.APRRounding
+        DumpString = DumpString & Delimiter & objLoan.YearType
+        DumpString = DumpString & Delimiter & objLoan.ShowCurrencySymbol
+        DumpString = DumpString & Delimiter & objLoan.CurrencySymbol
+        DumpString = DumpString & Delimiter & objLoan.DecimalPlaces
+        DumpString = DumpString & Delimiter & objLoan.DecimalSymbol
+        DumpString = DumpString & Delimiter & objLoan.ZeroListSpecifier
+        DumpString = DumpString & Delimiter & objLoan.Completed
+        DumpString = DumpString & Delimiter & objLoan.LateDate
+        DumpString = DumpString & Delimiter & objLoan.Creator
+        DumpString = DumpString & Delimiter & objLoan.Amendor
+        DumpString = DumpString & Delimiter & objLoan.CreateDate
+        DumpString = DumpString & Delimiter & objLoan.AmendDate
+        DumpString = DumpString & Delimiter & objLoan.Recycled
+        DumpString = DumpString & Delimiter & objLoan.RecycledBy
+        DumpString = DumpString & Delimiter & objLoan.RecycledDate
+        DumpString = DumpString & Delimiter & objLoan.Notes
         PrintLine(hFile, DumpString)
     Next
    
@@ -506,7 +506,7 @@ End Function
 'Description: Calls the update method to save each item in the collection
 '*****************************************************************************
 Public Sub Save()
-    Dim efJ As Loan
+    Dim objLoan As Loan
     Dim thisLoan As Loan
     
     On Error GoTo ErrHandler
@@ -514,9 +514,9 @@ Public Sub Save()
     'Instance a new loan object
     thisLoan = New Loan
     
-    For Each efJ In Me.List
+    For Each objLoan In Me.List
         
-        thisLoan = CType(efJ.CopyObject, Loan)
+        thisLoan = CType(objLoan.CopyObject, Loan)
         
         thisLoan.Update()
         
