@@ -69,7 +69,7 @@ Public Class IADOUtils
         Exit Function
 ErrorHandler:
         m_sLastError = Err.Number & " - " & Err.Description
-        If clone_rset.State = 1 Then clone_rset.Close()
+        If clone_rset.State = ADODB.ObjectStateEnum.adStateOpen Then clone_rset.Close()
         CObj(clone_rset).dispose()
         Exit Function
     End Function

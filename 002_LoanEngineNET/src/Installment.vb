@@ -210,7 +210,7 @@ Partial Public Class Installment
 		If TableTemp Is Nothing Then
 			OpenTable("", Structures.CursorType.NonIndexed, "", Structures.CursorPosition.NoRecord)
 		End If
-		If TableTemp.State = 0 Then
+		If TableTemp.State = ADODB.ObjectStateEnum.adStateClosed Then
 			OpenTable("", Structures.CursorType.NonIndexed, "", Structures.CursorPosition.NoRecord)
 		End If
 
@@ -350,7 +350,7 @@ ErrorHandler:
 		If TableTemp Is Nothing Then
 			OpenTable("", Structures.CursorType.NonIndexed, "", Structures.CursorPosition.NoRecord)
 		End If
-		If TableTemp.State = 0 Then
+		If TableTemp.State = ADODB.ObjectStateEnum.adStateClosed Then
 			OpenTable("", Structures.CursorType.NonIndexed, "", Structures.CursorPosition.NoRecord)
 		End If
 
@@ -446,7 +446,7 @@ ErrorHandler:
 		If TableTemp Is Nothing Then
 			OpenTable("", Structures.CursorType.NonIndexed, "", Structures.CursorPosition.NoRecord)
 		End If
-		If TableTemp.State = 0 Then
+		If TableTemp.State = ADODB.ObjectStateEnum.adStateClosed Then
 			OpenTable("", Structures.CursorType.NonIndexed, "", Structures.CursorPosition.NoRecord)
 		End If
 
@@ -480,7 +480,7 @@ ErrorHandler:
 		If TableTemp Is Nothing Then
 			OpenTable("", Structures.CursorType.NonIndexed, "", Structures.CursorPosition.NoRecord)
 		End If
-		If TableTemp.State = 0 Then
+		If TableTemp.State = ADODB.ObjectStateEnum.adStateClosed Then
 			OpenTable("", Structures.CursorType.NonIndexed, "", Structures.CursorPosition.NoRecord)
 		End If
 
@@ -518,7 +518,7 @@ ErrorHandler:
 		If TableTemp Is Nothing Then
 			OpenTable("", Structures.CursorType.NonIndexed, "", Structures.CursorPosition.NoRecord)
 		End If
-		If TableTemp.State = 0 Then
+		If TableTemp.State = ADODB.ObjectStateEnum.adStateClosed Then
 			OpenTable("", Structures.CursorType.NonIndexed, "", Structures.CursorPosition.NoRecord)
 		End If
 

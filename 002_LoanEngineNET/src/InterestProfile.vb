@@ -106,7 +106,7 @@ Public Class InterestProfile
         If TableTemp Is Nothing Then OpenTable()
         ' State 0 is the ADO closed state, so a closed recordset is reopened with the NonIndexed
         ' cursor type before searching.
-        If TableTemp.State = 0 Then
+        If TableTemp.State = ADODB.ObjectStateEnum.adStateClosed Then
             OpenTable(, Structures.CursorType.NonIndexed)
         End If
 
@@ -228,7 +228,7 @@ ErrLabel:
 
         'Enable the default error handler
         If TableTemp Is Nothing Then OpenTable()
-        If TableTemp.State = 0 Then
+        If TableTemp.State = ADODB.ObjectStateEnum.adStateClosed Then
             OpenTable(, Structures.CursorType.NonIndexed)
         End If
 
@@ -266,7 +266,7 @@ ErrLabel:
 
         gdbMain.Execute("DELETE FROM InterestProfiles WHERE ProfileID = " + CStr(CLng(ProfileID)), lngRecordsAffected)
         If Not TableTemp Is Nothing Then
-            If TableTemp.State = 1 Then TableTemp.Requery()
+            If TableTemp.State = ADODB.ObjectStateEnum.adStateOpen Then TableTemp.Requery()
         End If
 
         If lngRecordsAffected = 1 Then
@@ -296,7 +296,7 @@ ErrLabel:
 
         gdbMain.Execute("DELETE FROM InterestProfiles", lngRecordsAffected)
         If Not TableTemp Is Nothing Then
-            If TableTemp.State = 1 Then TableTemp.Requery()
+            If TableTemp.State = ADODB.ObjectStateEnum.adStateOpen Then TableTemp.Requery()
         End If
 
         If lngRecordsAffected > 0 Then DeleteAll = True
@@ -323,7 +323,7 @@ ErrLabel:
 
         'Enable the default error handler
         If TableTemp Is Nothing Then OpenTable()
-        If TableTemp.State = 0 Then
+        If TableTemp.State = ADODB.ObjectStateEnum.adStateClosed Then
             OpenTable(, Structures.CursorType.NonIndexed)
         End If
 
@@ -363,7 +363,7 @@ ErrLabel:
 
         'Enable the default error handler
         If TableTemp Is Nothing Then OpenTable()
-        If TableTemp.State = 0 Then
+        If TableTemp.State = ADODB.ObjectStateEnum.adStateClosed Then
             OpenTable(, Structures.CursorType.NonIndexed)
         End If
 
@@ -403,7 +403,7 @@ ErrLabel:
 
         'Enable the default error handler
         If TableTemp Is Nothing Then OpenTable()
-        If TableTemp.State = 0 Then
+        If TableTemp.State = ADODB.ObjectStateEnum.adStateClosed Then
             OpenTable(, Structures.CursorType.NonIndexed)
         End If
 

@@ -677,7 +677,7 @@ ErrorTrap:
 		
 		' The table is reopened when it is missing or closed; an ADO state of 0 means closed.
 		If TableTemp Is Nothing Then Call OpenTable()
-		If TableTemp.State = 0 Then Call OpenTable()
+		If TableTemp.State = ADODB.ObjectStateEnum.adStateClosed Then Call OpenTable()
 		
 		If LoanID = 0 Then LoanID = mlngLoanID
 		

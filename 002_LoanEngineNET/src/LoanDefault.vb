@@ -366,7 +366,7 @@ Public Class LoanDefault
         ' Reopens the table when the recordset was never created or is closed (State 0), so the
         ' search below always runs against an open table.
         If TableTemp Is Nothing Then Call OpenTable()
-        If TableTemp.State = 0 Then Call OpenTable()
+        If TableTemp.State = ADODB.ObjectStateEnum.adStateClosed Then Call OpenTable()
 
         If DefaultID = 0 Then
             DefaultID = Me.mlngDefaultID
@@ -522,7 +522,7 @@ RefreshMembersVer:
         On Error GoTo UpdateVer
 
         If TableTemp Is Nothing Then Call OpenTable()
-        If TableTemp.State = 0 Then Call OpenTable()
+        If TableTemp.State = ADODB.ObjectStateEnum.adStateClosed Then Call OpenTable()
 
         If IsNew Then
             Update = (AddNew() <> 0)
@@ -559,7 +559,7 @@ UpdateVer:
         gdbMain.Execute("DELETE FROM LoanDefaults WHERE DefaultID = " & CStr(DefaultID), lngRecordCount)
 
         If (Not TableTemp Is Nothing) Then
-            If TableTemp.State = 1 Then
+            If TableTemp.State = ADODB.ObjectStateEnum.adStateOpen Then
                 TableTemp.Requery()
             End If
         End If
@@ -589,7 +589,7 @@ DeleteVer:
         gdbMain.Execute("DELETE FROM LoanDefaults", lngRecordCount)
 
         If (Not TableTemp Is Nothing) Then
-            If TableTemp.State = 1 Then
+            If TableTemp.State = ADODB.ObjectStateEnum.adStateOpen Then
                 TableTemp.Requery()
             End If
         End If
@@ -616,7 +616,7 @@ DeleteAllVer:
         On Error GoTo KillVer
 
         If TableTemp Is Nothing Then Call Me.OpenTable()
-        If TableTemp.State = 0 Then Call Me.OpenTable()
+        If TableTemp.State = ADODB.ObjectStateEnum.adStateClosed Then Call Me.OpenTable()
 
         If DefaultID = 0 Then
             DefaultID = Me.mlngDefaultID
@@ -654,7 +654,7 @@ KillVer:
         On Error GoTo AddNewVer
 
         If TableTemp Is Nothing Then Call OpenTable()
-        If TableTemp.State = 0 Then Call OpenTable()
+        If TableTemp.State = ADODB.ObjectStateEnum.adStateClosed Then Call OpenTable()
 
         TableTemp.AddNew()
 
@@ -686,7 +686,7 @@ AddNewVer:
         On Error GoTo SaveChangesVer
 
         If TableTemp Is Nothing Then Call OpenTable()
-        If TableTemp.State = 0 Then Call OpenTable()
+        If TableTemp.State = ADODB.ObjectStateEnum.adStateClosed Then Call OpenTable()
 
         If Not IsSynchronised Then
             RaiseEvent NotSaved()
@@ -783,7 +783,7 @@ SaveMembersVer:
         On Error GoTo ClearDefaultsVer
 
         If TableTemp Is Nothing Then Call OpenTable()
-        If TableTemp.State = 0 Then Call OpenTable()
+        If TableTemp.State = ADODB.ObjectStateEnum.adStateClosed Then Call OpenTable()
 
         If (gstrProvider = "Microsoft.Jet.OLEDB.4.0") Or IsMSDASQLProvider() Then
             gdbMain.Execute("UPDATE LoanDefaults SET FirstDefault = " + CStr(0) + " WHERE FirstDefault = " + CStr(-1), lngRecordCount)

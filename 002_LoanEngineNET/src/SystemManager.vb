@@ -245,7 +245,7 @@ ErrorHandler:
         ' Does nothing when no Connection exists or its state is not 1, so it can run before
         ' any connect or twice in a row.
         If Not gdbMain Is Nothing Then
-            If gdbMain.State = 1 Then
+            If gdbMain.State = ADODB.ObjectStateEnum.adStateOpen Then
                 gdbMain.Close()
             End If
         End If
@@ -322,7 +322,7 @@ ErrorHandler:
             If Not gdbMain Is Nothing Then
                 ' This is the same check as CloseConnection: only an open connection (state 1)
                 ' is closed before it is replaced.
-                If gdbMain.State = 1 Then
+                If gdbMain.State = ADODB.ObjectStateEnum.adStateOpen Then
                     gdbMain.Close()
                 End If
             End If
