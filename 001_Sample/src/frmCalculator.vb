@@ -58,11 +58,11 @@ Friend Class frmCalculator
         TheLoan.Amount = Val(txtAmount.Text)
         TheLoan.Deposit = Val(txtDeposit.Text)
         TheLoan.UpFrontTotal = Val(txtUpFrontTotal.Text)
-        ' CheckState 1 is Checked, so only a ticked box sets Balloon.
-        TheLoan.Balloon = IIf(chkBalloonPayment.CheckState = 1, True, False)
+        ' Only a ticked box sets Balloon.
+        TheLoan.Balloon = IIf(chkBalloonPayment.CheckState = CheckState.Checked, True, False)
         TheLoan.BalloonPeriod = Val(txtBalloonPeriod.Text)
         TheLoan.BalloonAmount = Val(txtBalloonPayment.Text)
-        TheLoan.InterestOnly = IIf(chkInterestOnly.CheckState = 1, True, False)
+        TheLoan.InterestOnly = IIf(chkInterestOnly.CheckState = CheckState.Checked, True, False)
         TheLoan.InterestRate = Val(txtInterest.Text)
         TheLoan.InterestMethod = Loan.InterestMethodEnum.Yearly_Interest
         TheLoan.Periods = Val(txtPeriods.Text)
@@ -218,7 +218,7 @@ Friend Class frmCalculator
         txtDeposit.Text = ""
         txtBalloonPeriod.Text = ""
         txtBalloonPayment.Text = ""
-        chkBalloonPayment.CheckState = 0
+        chkBalloonPayment.CheckState = CheckState.Unchecked
         txtPeriods.Text = ""
         txtInterest.Text = ""
         txtCharges.Text = ""

@@ -107,7 +107,7 @@ Friend Class frmDatabase
 	Private Sub SetOptions()
 		' Unchecked (0) means Access mode, with a path label and the browse button; any other
 		' state means SQL Server mode.
-		If chkSQLServer.CheckState = 0 Then
+		If chkSQLServer.CheckState = CheckState.Unchecked Then
 			txtServer.Visible = True
 			lblProvider.Visible = True
 			lblProvider.Text = "Path"
