@@ -526,8 +526,8 @@ ErrorHandler:
         Attr = Attr & "DESCRIPTION=" & sDSN & vbNullChar
         Attr = Attr & "DSN=" & sDSN & vbNullChar
         Attr = Attr & "DATABASE=DB" & vbNullChar
-        Attr = Attr & "UID=Lorvedor" & vbNullChar
-        Attr = Attr & "PWD=myPassword" & vbNullChar
+        Attr = Attr & "UID=" & LoadSystemSetting("DSN", "UID") & vbNullChar
+        Attr = Attr & "PWD=" & LoadSystemSetting("DSN", "PWD") & vbNullChar
 
         retcode = SQLConfigDataSource(0, ODBC_ADD_DSN, Driver, Attr)
     End Sub
