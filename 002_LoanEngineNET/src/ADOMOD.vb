@@ -600,13 +600,13 @@ Module ADOMOD
     ''' </summary>
     Public Enum IXVATOR_IntDB_ADO_RecordSetOptions
 
-        adCmdText = 0
-        adCmdTable = 1
-        adCmdTableDirect = 2
-        adStoredProc = 3
-        adCmdUnknown = 4
-        adCommandFile = 5
-        asFetchAsync = 6
+        adCmdText = 1
+        adCmdTable = 2
+        adCmdTableDirect = 512
+        adStoredProc = 4
+        adCmdUnknown = 8
+        adCommandFile = 256
+        asFetchAsync = 32
 
     End Enum
 
