@@ -329,7 +329,7 @@ ERR_Handler:
                 Exit Sub
             End If
             If oCurrentInstallment.Period = Period And oCurrentInstallment.InstallmentType = Installment.InstallmentTypeEnum.Credit Then
-                oCurrentInstallment = NewInstallment
+                CType(mcolInstallments, IList).Item(CType(mcolInstallments, IList).IndexOf(oCurrentInstallment)) = NewInstallment
                 Exit For
             End If
         Next

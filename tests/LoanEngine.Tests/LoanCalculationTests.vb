@@ -106,6 +106,10 @@ Public Class LoanCalculationTests
                                 Dim lst As List(Of String) = Schedule(objLoan)
                                 Assert.Equal("1:413.24", lst(0))
                                 Assert.Equal("24:413.23", lst(23))
+                                ' A credit installment handed to SetCreditInstallment takes the old one's place.
+                                Dim objNew As New Installment With {.Period = 1, .Amount = 500, .InstallmentType = Installment.InstallmentTypeEnum.Credit}
+                                objLoan.SetCreditInstallment(1, objNew)
+                                Assert.Same(objNew, objLoan.GetCreditInstallment(1))
                                 objLoan = NewLoan()
                                 objLoan.InstallmentRounding = Loan.InstallmentRoundingMethodEnum.No_Rounding
                                 Schedule(objLoan)
