@@ -1192,6 +1192,12 @@ Partial Public Class Loan
             Exit Sub
         End If
 
+        ' The reload runs before the totals, so they are computed from the profile's rates.
+        If InterestMethod = InterestMethodEnum.Variable_Interest Then
+            ' in case of variable interest, the interest profile has to be recalculated
+            Interests.LoadInterests(mlngInterestProfileID)
+        End If
+
         '== calculate the advance amounts
         mcurAdvance = CalcAdvance() 'populate the advance amount
 
@@ -1217,13 +1223,6 @@ Partial Public Class Loan
         ' Computed after the total charge for credit and before the total amount payable.
         mcurBalancePayable = CalcBalancePayable
         mcurTotalAmountPayable = CalcTotalAmountPayable
-
-        ' The reload runs after all the totals, so the totals above were computed from whatever
-        ' Interests held before this call.
-        If InterestMethod = InterestMethodEnum.Variable_Interest Then
-            ' in case of variable interest, the interest profile has to be recalculated
-            Interests.LoadInterests(mlngInterestProfileID)
-        End If
 
         '== Calculate the last installment date
         mdteFinalInstallmentDate = CalcFinalInstallmentDate()

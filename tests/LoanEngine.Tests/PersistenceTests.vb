@@ -258,6 +258,10 @@ Public Class PersistenceTests
                                 objLoan.InterestProfileID = objProfile.ProfileID
                                 objLoan.Calculate()
                                 Assert.Equal(24, objLoan.Interests.Count)
+                                ' The first Calculate already totals from the profile's rates.
+                                Dim curCharges As Decimal = objLoan.InterestCharges
+                                objLoan.Calculate()
+                                Assert.Equal(objLoan.InterestCharges, curCharges)
                                 Assert.Equal(71.25D, Math.Round(objLoan.CalcVariableInterestPeriodCharges(1), 2))
                                 Assert.Equal(47.68D, Math.Round(objLoan.CalcVariableInterestPeriodCharges(13), 2))
                                 Dim intID As Integer = 0
