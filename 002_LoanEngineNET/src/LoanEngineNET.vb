@@ -204,7 +204,7 @@ ErrEmpty:
             'see if there is a filter on the table
             'if so, count all records that match the conditions of the filter
             strWhere = ""
-            If Not TableTemp.Filter = 0 Then
+            If Not CStr(TableTemp.Filter) = "0" Then
                 If mstrSQL <> "" Then
                     strWhere = Trim(Right(mstrSQL, Len(mstrSQL) - Len(mstrDefaultQuery)))
                     ' Cuts the ORDER BY clause because it cannot follow the WHERE of a Count(*)
@@ -232,7 +232,7 @@ ErrEmpty:
 
             Exit Property
 ErrCount:
-            RStemp.Close()
+            If RStemp.State = ObjectStateEnum.adStateOpen Then RStemp.Close()
             RStemp.Dispose()
             RecordCount = -1
 
@@ -532,7 +532,7 @@ ErrOpenTable:
         ' the same way from MoveLast.
         If blnReverse = False Then
             MoveFirst()
-            RaiseEvent Enumerated()
+            If Not EOF() Then RaiseEvent Enumerated()
 
             Do Until EOF()
                 MoveNext()
@@ -540,7 +540,7 @@ ErrOpenTable:
             Loop
         Else
             MoveLast()
-            RaiseEvent Enumerated()
+            If Not BOF() Then RaiseEvent Enumerated()
 
             Do Until BOF()
                 MovePrevious()

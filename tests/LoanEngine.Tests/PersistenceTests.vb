@@ -221,6 +221,19 @@ Public Class PersistenceTests
                                 Call New StatusCode With {.StatusName = "Open", .StepNumber = 1}.Update()
                                 Dim objStatus As New StatusCode
                                 Assert.True(objStatus.SelectFirstStatusCode())
+                                ' A text filter is counted through the query, a count that fails answers -1, and an
+                                ' empty table raises no Enumerated.
+                                objStatus.SQL = "SELECT * FROM StatusCodes WHERE StepNumber = 2"
+                                objStatus.Filter = "StepNumber = 2"
+                                Assert.Equal(1, objStatus.RecordCount)
+                                objStatus.SQL = "SELECT * FROM StatusCodes"
+                                objStatus.Filter = "StepNumber = 2"
+                                Assert.Equal(-1, objStatus.RecordCount)
+                                Dim intEnumerated As Integer = 0
+                                AddHandler objStatus.Enumerated, Sub() intEnumerated += 1
+                                objStatus.SQL = "SELECT * FROM StatusCodes WHERE StepNumber = 9"
+                                objStatus.Enumerate()
+                                Assert.Equal(0, intEnumerated)
                                 Dim intID As Integer = 0
                                 NewLoan().SaveLoan(intID)
                                 Dim colStatus As New StatusCodes
